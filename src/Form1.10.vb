@@ -189,7 +189,7 @@ Partial Public Class Form1
         End If
     End Sub
     
-    Private Sub BackgroundWorker3_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker3.DoWork, BackgroundWorker3.RunWorkerCompleted
+    Private Sub BackgroundWorker3_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker3.DoWork
 
         ' Walks every thumbnail. A match is queued in holdart as "image|path" and its index is
         ' kept in addborder.

@@ -533,7 +533,7 @@ Partial Public Class Form1
 
                 Dim dostuff As String
                 dostuff = "Archivist"
-                ThreadPool.QueueUserWorkItem(AddressOf thumb_load1, dostuff)
+                ThreadPool.QueueUserWorkItem(AddressOf Lthumb, dostuff)
                 ' The work item is not awaited; the UI thread only pauses 50 ms after queuing it.
                 Thread.Sleep(50)
             Catch

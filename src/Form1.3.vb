@@ -458,7 +458,7 @@ Partial Public Class Form1
 
                 Dim webthread As String = "Archivist"
                 'queue work item - execute with the web lookup procedure
-                System.Threading.ThreadPool.QueueUserWorkItem(AddressOf webbing, webthread)
+                System.Threading.ThreadPool.QueueUserWorkItem(AddressOf GetAppleJSON, webthread)
                 System.Threading.Thread.Sleep(50)
 
             Catch

@@ -169,9 +169,9 @@ Partial Public Class Form1
         cleanslate()
     End Sub
     ''' <summary>
-    ''' Re-enables the menu item on both DoWork and RunWorkerCompleted of BackgroundWorker3.
+    ''' Re-enables the menu item when BackgroundWorker3 has finished.
     ''' </summary>
-    Private Sub BackgroundWorker3_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker3.DoWork, BackgroundWorker3.RunWorkerCompleted
+    Private Sub BackgroundWorker3_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker3.RunWorkerCompleted
         ToolStripMenuItem2.Enabled = True
     End Sub
     Sub cleanslate()
