@@ -36,7 +36,7 @@ Partial Public Class Form1
     Dim holdarray As New Collections.ArrayList
     Dim contents As New Collections.ArrayList
     Dim Musicinfo As New UltraID3
-    Dim temploc As String = Application.StartupPath & "\temp_posters\"
+    Dim temploc As String = IO.Path.Combine(Application.StartupPath, "temp_posters") & IO.Path.DirectorySeparatorChar
     Dim MovieTrailer As String = Application.StartupPath & "\Movie_Trailers\"
     Dim tempimageloc As String = String.Empty
     Dim appstart As String = Application.StartupPath
@@ -205,9 +205,6 @@ Partial Public Class Form1
 
         'Load Image Controls
 
-        AddHandler thumb_pic.DragEnter, AddressOf Picture_dragenter
-        AddHandler thumb_pic.DragDrop, AddressOf Picture_dragdrop
-
 
         'clear current files from last run
         ' check for temp dir
@@ -375,7 +372,7 @@ Partial Public Class Form1
             '***************************************************
             'unzip only skin wanted to appstart\skin file
             '***************************************************
-            Dim shellApp As Object = Activator.CreateInstance(Type.GetTypeFromProgID("Shell.Application"))
+            Dim shellApp As Object = CreateObject("Shell.Application")
             Dim sfolder2 As Object = shellApp.NameSpace(appstart & "\skin")
             ' Shell.Application opens the archive as a folder only with a .zip name, so av.dll is
             ' renamed for the copy and renamed back afterwards.

@@ -80,7 +80,7 @@ Partial Public Class Form1
             media_fields(tracktitle, artist, year, artist, track & [of], album, "", "", "", "", comments, genre, "", "", "", "", "")
         Else
             clearfields()
-            Dim temppath As String = "atomicparsley "
+            Dim temppath As String = "atomicparsley"
             Dim atomicParsley As New Process()
             With atomicParsley
                 .StartInfo.WindowStyle = ProcessWindowStyle.Hidden

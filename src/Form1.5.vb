@@ -24,7 +24,7 @@ Partial Public Class Form1
         search2.Checked = True
     End Sub
 
-    Private Sub BTN_MARK1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTN_MARK1.Click
+    Private Sub BTN_MARK1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTN_MARK1.Click, BTN_MARK2.Click
         markmeta()
     End Sub
 

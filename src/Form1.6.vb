@@ -51,7 +51,7 @@ Partial Public Class Form1
                 ' exist either, blank.jpg from appstart is used, so a picture path is always set.
                 tempimageloc = hold(0)
                 If FileIO.FileSystem.FileExists(hold(0)) = False Then
-                    tempimageloc = appstart & "\blank.jpg"
+                    tempimageloc = IO.Path.Combine(appstart, "blank.jpg")
                 End If
 
             End Try
@@ -198,9 +198,8 @@ Partial Public Class Form1
 
                         FileIO.FileSystem.CopyFile(temploc & FileIO.FileSystem.GetName(hold(1)), hold(1), True)
 
-                        ' Rebuilds the folder of hold(1), up to and including the last "\", to
-                        ' delete the renamed original.
-                        FileIO.FileSystem.DeleteFile(Mid(hold(1), 1, hold(1).LastIndexOf("\") + 1) & thing.ToString + ".mp3", FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                        ' The renamed original, in the folder of hold(1), is deleted.
+                        FileIO.FileSystem.DeleteFile(IO.Path.Combine(IO.Path.GetDirectoryName(hold(1)), thing.ToString + ".mp3"), FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
                     Catch
 
                     End Try

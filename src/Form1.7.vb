@@ -93,9 +93,9 @@ Partial Public Class Form1
                     killjob = False
                     Exit For
                 End If
-                tagInfo = New FileInfo(Replace(tagsplit(0), """", ""))
+                tagInfo = New FileInfo(Replace(tagsplit(0), """", "").Trim)
                 currentfilesize = CULng(tagInfo.Length)
-                progressfile = Replace(tagsplit(0), """", "")
+                progressfile = Replace(tagsplit(0), """", "").Trim
                 ' ProgressBar.Maximum is an Integer. Files over 2,000,000,000 bytes get a fixed
                 ' maximum of 100 and the wait label. Smaller files use their byte size as the
                 ' maximum, so the timer can set Value to the bytes written.
@@ -114,7 +114,7 @@ Partial Public Class Form1
                         .StartInfo.CreateNoWindow = True
                         .StartInfo.UseShellExecute = False
                         .StartInfo.RedirectStandardOutput = True
-                        .StartInfo.FileName = "atomicparsley.exe "
+                        .StartInfo.FileName = "atomicparsley.exe"
                         .StartInfo.Arguments = processarray(x)
                         .Start()
                     End With

@@ -295,7 +295,7 @@ Partial Public Class Form1
 
         Try
 
-            Dim cmd As String = "fpcalc.exe "
+            Dim cmd As String = "fpcalc.exe"
             Dim proc As New Process
             With proc
                 .StartInfo.WindowStyle = ProcessWindowStyle.Hidden

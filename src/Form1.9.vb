@@ -395,7 +395,7 @@ Partial Public Class Form1
 
     End Function
     Function DrawReflection(ByVal img As Image, ByVal Rcolor As Color)
-        Dim Bot As New Bitmap(img.Width, img.Height * 1.5, Imaging.PixelFormat.Format64bppPArgb)
+        Dim Bot As New Bitmap(img.Width, img.Height * 1.5, Imaging.PixelFormat.Format32bppPArgb)
         Dim Brush As Brush = New LinearGradientBrush(New Rectangle(0, 0, img.Width + 10, Me.Height), Color.Transparent, Rcolor, LinearGradientMode.Vertical)
         Dim GFX As Graphics = Graphics.FromImage(Bot)
         Dim imge2 As Bitmap = img

@@ -29,9 +29,21 @@ Public Module Program
         Next
     End Sub
 
+    ''' <summary>The file name to give the next Save As dialog.</summary>
+    Public SaveAs As String
+
     Private Sub AnswerOpenBoxes(ByVal sender As Object, ByVal e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If f.GetType().Name <> "MessageBoxForm" OrElse Not f.Visible Then Continue For
+            If Not f.Visible Then Continue For
+            If f.Text = "Browse For Folder" Then f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+            ' Mono's file dialog locks up when Save is pressed while it still reads the folder.
+            If f.Text = "Save As" AndAlso Now > CDate(If(f.Tag, Now.AddSeconds(1))) Then
+                f.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = SaveAs
+                f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
+            ElseIf f.Text = "Save As" AndAlso f.Tag Is Nothing Then
+                f.Tag = Now.AddSeconds(1)
+            End If
+            If f.GetType().Name <> "MessageBoxForm" Then Continue For
             Dim buttons = f.Controls.OfType(Of Button)().ToList()
             Dim wanted As String = If(answers.Count > 0, answers.Dequeue(), If(buttons.Any(Function(b) b.Text = "OK"), "OK", "No"))
             Seen.Add(f.Text & "|" & CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
@@ -58,12 +70,60 @@ Public Module Program
         Return form
     End Function
 
-    ''' <summary>Hides Form1 and drops it without closing it: its FormClosed ends the process.</summary>
+    ''' <summary>Hides Form1 and drops it without closing it (its FormClosed ends the process), once
+    ''' the lookups that it started on other threads have had time to end.</summary>
     Public Sub DropForm1()
         If Global.smartcoverart.My.MyProject.Forms.m_Form1 Is Nothing Then Return
+        Pump(Function() False, 1)
         Global.smartcoverart.My.MyProject.Forms.m_Form1.Hide()
         Global.smartcoverart.My.MyProject.Forms.m_Form1 = Nothing
     End Sub
+
+    ''' <summary>A new folder with media files in it and in a subfolder, and a file of another kind.</summary>
+    Public Function MediaFolder() As String
+        Dim folder As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "media", Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(folder, "sub"))
+        File.Copy(Media("tone.mp3"), Path.Combine(folder, "alpha.mp3"))
+        File.Copy(Media("tone.mp4"), Path.Combine(folder, "Beta.mp4"))
+        File.Copy(Media("tone.mp4"), Path.Combine(folder, "Charlie.mp4"))
+        File.Copy(Media("tone.mp4"), Path.Combine(folder, "sub", "bravo.m4v"))
+        File.WriteAllText(Path.Combine(folder, "notes.txt"), "not media")
+        Return folder
+    End Function
+
+    ''' <summary>A file of tests/media.</summary>
+    Public Function Media(ByVal name As String) As String
+        Return Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "media", name))
+    End Function
+
+    ''' <summary>Loads a folder as the user does: Load Media, the folder picked, OK.</summary>
+    Public Function LoadFolder(ByVal form As Form1, ByVal folder As String, ByVal count As Integer) As List(Of PictureBox)
+        CType(Field(form, "folder"), FolderBrowserDialog).SelectedPath = folder
+        form.StartToolStripMenuItem.PerformClick()
+        Assert.IsTrue(Pump(Function() Thumbnails(form).Count = count), "thumbnails")
+        Return Thumbnails(form)
+    End Function
+
+    Public Function Thumbnails(ByVal form As Form1) As List(Of PictureBox)
+        Return form.FL.Controls.OfType(Of PictureBox)().ToList()
+    End Function
+
+    ''' <summary>Raises a control's event as the mouse or the keyboard would: OnClick, OnDoubleClick, ...</summary>
+    Public Sub Raise(ByVal control As Control, ByVal onEvent As String, ByVal args As EventArgs)
+        GetType(Control).GetMethod(onEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, New Object() {args})
+    End Sub
+
+    Public Sub Drop(ByVal control As Control, ByVal ParamArray files() As String)
+        Dim data As New DataObject(DataFormats.FileDrop, files)
+        Raise(control, "OnDragEnter", New DragEventArgs(data, 0, 0, 0, DragDropEffects.All, DragDropEffects.None))
+        Raise(control, "OnDragDrop", New DragEventArgs(data, 0, 0, 0, DragDropEffects.All, DragDropEffects.Move))
+    End Sub
+
+    ''' <summary>What the xdg-open stand-in was asked to open.</summary>
+    Public Function Opened() As String
+        Dim log As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "xdg-open.log")
+        Return If(File.Exists(log), File.ReadAllText(log), "")
+    End Function
 
     Public Function Field(ByVal form As Object, ByVal name As String) As Object
         Return GetType(Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)

@@ -13,21 +13,48 @@ Public Module Runner
         runner.Load(GetType(Runner).Assembly, New Dictionary(Of String, Object))
         Dim filter As ITestFilter = TestFilter.Empty
         If args.Length > 0 Then filter = TestFilter.FromXml("<filter><test re=""1"">" & Security.SecurityElement.Escape(args(0)) & "</test></filter>")
-        Dim result As ITestResult = runner.Run(TestListener.NULL, filter)
+        Dim result As ITestResult = runner.Run(New Progress(Console.Out), filter)
+        Console.WriteLine()
         Print(result)
         Console.WriteLine()
         Console.WriteLine(result.PassCount & " passed, " & result.FailCount & " failed")
-        Return If(result.FailCount = 0 AndAlso result.PassCount > 0, 0, 1)
+        ' Exit, not Return: a lookup thread of the program's may still hold a message box open.
+        Environment.Exit(If(result.FailCount = 0 AndAlso result.PassCount > 0, 0, 1))
+        Return 1
     End Function
 
+    ''' <summary>Prints each failure with its message and stack.</summary>
     Private Sub Print(ByVal result As ITestResult)
-        If Not result.Test.IsSuite OrElse result.ResultState.Site <> FailureSite.Child AndAlso result.ResultState.Status = TestStatus.Failed Then
-            Console.WriteLine(result.ResultState.Status.ToString() & "  " & result.FullName & "  (" & result.Duration.ToString("0.0") & " s)")
-            If result.ResultState.Status = TestStatus.Failed Then Console.WriteLine(result.Message & vbLf & result.StackTrace)
+        If result.ResultState.Status = TestStatus.Failed AndAlso result.ResultState.Site <> FailureSite.Child Then
+            Console.WriteLine("Failed  " & result.FullName & vbLf & result.Message & vbLf & result.StackTrace)
         End If
         For Each child As ITestResult In result.Children
             Print(child)
         Next
     End Sub
+
+    ''' <summary>Names each test as it ends, on the console as it was before the run took it over.</summary>
+    Private Class Progress
+        Implements ITestListener
+
+        Private ReadOnly out As IO.TextWriter
+
+        Public Sub New(ByVal out As IO.TextWriter)
+            Me.out = out
+        End Sub
+
+        Public Sub TestFinished(ByVal result As ITestResult) Implements ITestListener.TestFinished
+            If Not result.Test.IsSuite Then out.WriteLine(result.ResultState.Status.ToString() & "  " & result.Test.Name)
+        End Sub
+
+        Public Sub TestStarted(ByVal test As ITest) Implements ITestListener.TestStarted
+        End Sub
+
+        Public Sub TestOutput(ByVal output As TestOutput) Implements ITestListener.TestOutput
+        End Sub
+
+        Public Sub SendMessage(ByVal message As TestMessage) Implements ITestListener.SendMessage
+        End Sub
+    End Class
 
 End Module

@@ -7,7 +7,7 @@ Public Class StartTests
     End Sub
 
     <TearDown>
-    Public Sub Drop()
+    Public Sub Finish()
         Program.DropForm1()
     End Sub
 
