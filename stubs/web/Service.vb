@@ -301,7 +301,8 @@ Public Module Service
         Dim pfx As String = Path.Combine(folder, "ca.pfx")
         If Not File.Exists(pfx) Then
             Using key As RSA = RSA.Create(2048)
-                Dim request As New CertificateRequest("CN=Smart Cover Art web stand-in CA", key, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1)
+                ' A name of its own for each CA made, so that Mono's trust store (kept by name) adds it.
+                Dim request As New CertificateRequest("CN=Smart Cover Art web stand-in CA " & DateTime.UtcNow.Ticks, key, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1)
                 request.CertificateExtensions.Add(New X509BasicConstraintsExtension(True, False, 0, True))
                 request.CertificateExtensions.Add(New X509KeyUsageExtension(X509KeyUsageFlags.KeyCertSign Or X509KeyUsageFlags.CrlSign, True))
                 Using made As X509Certificate2 = request.CreateSelfSigned(DateTimeOffset.Now.AddDays(-1), DateTimeOffset.Now.AddYears(10))
