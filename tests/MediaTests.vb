@@ -1,6 +1,6 @@
 Imports smartcoverart.Tests.Program
 
-<TestFixture>
+<TestFixture, Order(1)>
 Public Class MediaTests
 
     Private form As Form1
@@ -193,7 +193,7 @@ Public Class MediaTests
         Dim reloaded As Bitmap = CType(Thumbnails(form).Single(Function(p) p.Name.EndsWith("Beta.mp4")).Image, Bitmap)
         Assert.Greater(reloaded.GetPixel(10, 10).R, 200)
         Assert.Less(reloaded.GetPixel(10, 10).G, 50)
-        Assert.AreEqual(1, Registry.CurrentUser.OpenSubKey("SOFTWARE\OWL2").GetValue("DayCount"))
+        Assert.AreEqual(1, Stored("DayCount"))
     End Sub
 
     ''' <summary>Bulk Cover Mode over the loaded folder: every thumbnail gets a checked box.</summary>
@@ -268,7 +268,7 @@ Public Class MediaTests
         form.BTN_MARK1.PerformClick()
         Save()
         Assert.AreEqual("DEMO LIMIT REACHED ABORTING JOB...", form.upnext.Text)
-        Assert.AreEqual(26, Registry.CurrentUser.OpenSubKey("SOFTWARE\OWL2").GetValue("DayCount"))
+        Assert.AreEqual(26, Stored("DayCount"))
         Assert.IsTrue(Pump(Function() Thumbnails(form).Count = 4))
 
 

@@ -22,6 +22,13 @@ Public Module Program
         End If
     End Sub
 
+    ''' <summary>A value of HKCU\SOFTWARE\OWL2, read with a handle that is closed at once.</summary>
+    Public Function Stored(ByVal name As String) As Object
+        Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\OWL2")
+            Return key.GetValue(name)
+        End Using
+    End Function
+
     ''' <summary>The buttons to press on the next message boxes, in order; then OK, else No.</summary>
     Public Sub Answer(ByVal ParamArray buttons() As String)
         For Each b In buttons

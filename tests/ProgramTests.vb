@@ -1,7 +1,7 @@
 Imports smartcoverart.Tests.Program
 
 ''' <summary>The update check, skins, players, help and the demo's count.</summary>
-<TestFixture>
+<TestFixture, Order(2)>
 Public Class ProgramTests
 
     <SetUp>
@@ -16,7 +16,7 @@ Public Class ProgramTests
 
     Private Const UpdateOffer As String = "New Version : 1.5 --> 1.6|There is a new version of Smart Cover Art!"
 
-    <Test>
+    <Test, Order(1)>
     Public Sub TheStartOffersANewerVersionFromTheUpdateServerButNotTheCurrentOne()
         Dim form As Form1 = ShowForm1()
         Assert.IsTrue(Seen.Any(Function(s) s.StartsWith(UpdateOffer & vbLf & vbLf & "Your current version is 1.5 the new version is 1.6")))
@@ -32,7 +32,7 @@ Public Class ProgramTests
         End Try
     End Sub
 
-    <Test>
+    <Test, Order(1)>
     Public Sub TheDemoLocksTheSkinsAfterTheFourthAndARegisteredCopyNone()
         Dim form As Form1 = ShowForm1()
         Assert.AreEqual({True, True, True, True, False, False}, form.ToolStripMenuItem1.DropDownItems.Cast(Of ToolStripMenuItem)().Select(Function(s) Not s.Text.EndsWith(" - OFF DEMO")))
@@ -42,6 +42,9 @@ Public Class ProgramTests
         Assert.IsFalse(form.ToolStripMenuItem1.DropDownItems.Cast(Of ToolStripMenuItem)().Any(Function(s) s.Text.EndsWith(" - OFF DEMO")))
     End Sub
 
+    ''' <summary>Last of all the tests (the only one with no Order): Form1_Load leaves the key's handle
+    ''' open on a later start, and Mono's registry cache then finds the key after a later test's Reset
+    ''' has deleted it.</summary>
     <Test>
     Public Sub TheSkinAppliedMessageShowsOnceAfterARestart()
         ShowForm1()
@@ -51,14 +54,14 @@ Public Class ProgramTests
         End Using
         ShowForm1()
         CollectionAssert.Contains(Seen, "In New Skin|New application skin has been successfully applied.")
-        Assert.AreEqual("0", Registry.CurrentUser.OpenSubKey("SOFTWARE\OWL2").GetValue("Restart"))
+        Assert.AreEqual("0", Stored("Restart"))
         DropForm1()
         Seen.Clear()
         ShowForm1()
         CollectionAssert.DoesNotContain(Seen, "In New Skin|New application skin has been successfully applied.")
     End Sub
 
-    <Test>
+    <Test, Order(1)>
     Public Sub ThePlayersMenuListsTheRegistrysProgramsForTheTrailer()
         Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\FileExts\.m4v\OpenWithList")
             key.SetValue("a", "vlc.exe")
@@ -73,7 +76,7 @@ Public Class ProgramTests
         Assert.IsTrue(Seen.Any(Function(s) s.StartsWith("Exception With Player - Pick Another|")))
     End Sub
 
-    <Test>
+    <Test, Order(1)>
     Public Sub AboutShowsTheTitleAndVersion()
         Dim form As Form1 = ShowForm1()
         form.AboutToolStripMenuItem.PerformClick()
@@ -84,7 +87,7 @@ Public Class ProgramTests
         Assert.IsTrue(Pump(Function() Not about.Visible, 5))
     End Sub
 
-    <Test>
+    <Test, Order(1)>
     Public Sub TheDemoCountsTheSavesLeftAndIsOverAtTwentyFive()
         Dim form As Form1 = ShowForm1()
         Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\OWL2", True)

@@ -1,4 +1,6 @@
-<TestFixture>
+Imports smartcoverart.Tests.Program
+
+<TestFixture, Order(1)>
 Public Class StartTests
 
     <SetUp>
@@ -19,13 +21,12 @@ Public Class StartTests
         Assert.IsFalse(splash.Visible)
         Dim form As Form1 = Global.smartcoverart.My.MyProject.Forms.Form1
 
-        Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\OWL2")
-        Assert.AreEqual(Format(Now, "MM-dd-yyyy"), key.GetValue("InstallDate"))
-        Assert.AreEqual(Format(Now.AddDays(7), "MM-dd-yyyy"), key.GetValue("StopDate"))
-        Assert.AreEqual(0, key.GetValue("DayCount"))
-        Assert.AreEqual("ON", key.GetValue("Trial"))
-        Assert.AreEqual("Default.skf", key.GetValue("SkinInfo"))
-        Assert.AreEqual("|-vf ""transpose=2,transpose=2""|-vf ""transpose=1""|-vf format=gray", key.GetValue("Switches"))
+        Assert.AreEqual(Format(Now, "MM-dd-yyyy"), Stored("InstallDate"))
+        Assert.AreEqual(Format(Now.AddDays(7), "MM-dd-yyyy"), Stored("StopDate"))
+        Assert.AreEqual(0, Stored("DayCount"))
+        Assert.AreEqual("ON", Stored("Trial"))
+        Assert.AreEqual("Default.skf", Stored("SkinInfo"))
+        Assert.AreEqual("|-vf ""transpose=2,transpose=2""|-vf ""transpose=1""|-vf format=gray", Stored("Switches"))
 
         Dim version As Version = GetType(Form1).Assembly.GetName().Version
         Assert.AreEqual("Smart Cover Art  v" & version.Major & "." & version.Minor & " ** DEMO **", form.Text)

@@ -1,7 +1,7 @@
 Imports smartcoverart.Tests.Program
 
 ''' <summary>The jobs that ask the web, answered by the web stand-in (stubs/web) through http_proxy.</summary>
-<TestFixture>
+<TestFixture, Order(1)>
 Public Class WebTests
 
     Private form As Form1
@@ -96,7 +96,7 @@ Public Class WebTests
         reg.TextBox2.Text = "user@mail.example"
         reg.Button2.PerformClick()
         CollectionAssert.Contains(Seen, "Key Not Issued|Key entered has not been issued to you.  Please purchase another key or contact support.")
-        Assert.AreEqual("", Registry.CurrentUser.OpenSubKey("SOFTWARE\OWL2").GetValue("BuyCode"))
+        Assert.AreEqual("", Stored("BuyCode"))
         reg.Hide()
 
         Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\OWL2", True)
@@ -119,10 +119,11 @@ Public Class WebTests
     <Test>
     Public Sub AMovieSearchWithNoMatchListsNothing()
         form.M_Name.Text = "Nothing Like This"
+        Seen.Clear()
         form.namelookup.PerformClick()
         Pump(Function() False, 2)
         CollectionAssert.IsEmpty(Found())
-        Assert.AreEqual(1, Seen.Count)
+        CollectionAssert.IsEmpty(Seen)
     End Sub
 
 End Class
