@@ -358,7 +358,7 @@ Partial Public Class Form1
                                         MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, _
                                         "Confirm New Skin") = MsgBoxResult.Yes) Then
 
-            Dim sourceDirectory As String = appstart & "\skin"
+            Dim sourceDirectory As String = appstart & "\Skin"
             Dim NewkeyReg As Microsoft.Win32.RegistryKey
 
             'delete all skins
@@ -373,7 +373,7 @@ Partial Public Class Form1
             'unzip only skin wanted to appstart\skin file
             '***************************************************
             Dim shellApp As Object = CreateObject("Shell.Application")
-            Dim sfolder2 As Object = shellApp.NameSpace(appstart & "\skin")
+            Dim sfolder2 As Object = shellApp.NameSpace(appstart & "\Skin")
             ' Shell.Application opens the archive as a folder only with a .zip name, so av.dll is
             ' renamed for the copy and renamed back afterwards.
             Rename(appstart & "\av.dll", appstart & "\av.zip")
@@ -391,7 +391,7 @@ Partial Public Class Form1
 
             '**************************************************
             'delete all skins except one wanted
-            sourceDirectory = appstart & "\skin"
+            sourceDirectory = appstart & "\Skin"
             Try
                 ' The archive unpacks every skin; all but the chosen one are removed again.
                 For Each skinfile As String In Directory.GetFiles(sourceDirectory, "*.skf")
