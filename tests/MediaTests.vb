@@ -159,12 +159,6 @@ Public Class MediaTests
         Assert.AreEqual("Tone Song", form.M_Name.Text)
     End Sub
 
-    ''' <summary>Saves as the user does (menu Save) and waits for the writing to end.</summary>
-    Private Sub Save()
-        Assert.IsTrue(Pump(Function() form.ToolStripMenuItem2.Enabled, 5), "Save enabled")
-        form.ToolStripMenuItem2.PerformClick()
-        Assert.IsTrue(Pump(Function() Not form.BackgroundWorker1.IsBusy AndAlso Not CBool(Field(form, "stopworking")), 30), "save")
-    End Sub
 
     <Test>
     Public Sub SaveWritesTheQueuedCoversAndFieldsIntoTheFilesAndReloads()
@@ -178,7 +172,7 @@ Public Class MediaTests
         form.M_Track1.Text = "3 of 12"
         form.M_Disk1.Text = "1 of 2"
         form.BTN_MARK1.PerformClick()
-        Save()
+        Save(form)
 
         Using movie As TagLib.File = TagLib.File.Create(Path.Combine(folder, "Beta.mp4"))
             Assert.AreEqual({"Saved Movie", "3", "12", "1", "2", "1"}, {movie.Tag.Title, CStr(movie.Tag.Track), CStr(movie.Tag.TrackCount), CStr(movie.Tag.Disc), CStr(movie.Tag.DiscCount), CStr(movie.Tag.Pictures.Length)})
@@ -219,7 +213,7 @@ Public Class MediaTests
         CollectionAssert.IsEmpty(form.thumb_pic.Controls)
         form.M_Name.Text = "Bulk Title"
         Answer("Yes")
-        Save()
+        Save(form)
         CollectionAssert.Contains(Seen, "ATTENTION|BULK WARNING!  The following files will all have the same selected image and/or metadata encoded..." &
                                   vbLf & vbLf & "alpha.mp3, Beta.mp4, Charlie.mp4, " & vbLf & vbLf & "IS THIS OK?")
         Assert.AreEqual({"Bulk Title 1", "Bulk Title 1", "Bulk Title 1", "Tone Movie 0"}, {Title("alpha.mp3"), Title("Beta.mp4"), Title("Charlie.mp4"), Title(Path.Combine("sub", "bravo.m4v"))})
@@ -266,7 +260,7 @@ Public Class MediaTests
         Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith("Beta.mp4")), "OnClick", EventArgs.Empty)
         form.M_Name.Text = "Saved Movie"
         form.BTN_MARK1.PerformClick()
-        Save()
+        Save(form)
         Assert.AreEqual("DEMO LIMIT REACHED ABORTING JOB...", form.upnext.Text)
         Assert.AreEqual(26, Stored("DayCount"))
         Assert.IsTrue(Pump(Function() Thumbnails(form).Count = 4))

@@ -126,11 +126,13 @@ Public Module Program
         Raise(control, "OnDragDrop", New DragEventArgs(data, 0, 0, 0, DragDropEffects.All, DragDropEffects.Move))
     End Sub
 
-    ''' <summary>What the xdg-open stand-in was asked to open.</summary>
-    Public Function Opened() As String
-        Dim log As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "xdg-open.log")
-        Return If(File.Exists(log), File.ReadAllText(log), "")
-    End Function
+    ''' <summary>Saves as the user does (menu Save) and waits for the writing to end.</summary>
+    Public Sub Save(ByVal form As Form1)
+        Assert.IsTrue(Pump(Function() form.ToolStripMenuItem2.Enabled, 5), "Save enabled")
+        form.ToolStripMenuItem2.PerformClick()
+        Assert.IsTrue(Pump(Function() Not form.BackgroundWorker1.IsBusy AndAlso Not CBool(Field(form, "stopworking")), 30), "save")
+    End Sub
+
 
     Public Function Field(ByVal form As Object, ByVal name As String) As Object
         Return GetType(Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)

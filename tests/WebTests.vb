@@ -74,8 +74,7 @@ Public Class WebTests
         form.CoverAndMetadataToolStripMenuItem.PerformClick()
         Assert.IsTrue(Pump(Function() Not form.BackgroundWorker3.IsBusy AndAlso form.ToolStripMenuItem2.Enabled))
         CollectionAssert.Contains(holdmeta, "MARK|" & blueTone & "|The Blue Tone| Ada Lumen| 2010||||||||(PG-13)    A lighthouse keeper hears one note every night and follows it out to sea.| Drama|||||")
-        form.ToolStripMenuItem2.PerformClick()
-        Assert.IsTrue(Pump(Function() Not form.BackgroundWorker1.IsBusy AndAlso Not CBool(Field(form, "stopworking")), 30))
+        Save(form)
         Using movie As TagLib.File = TagLib.File.Create(blueTone)
             Assert.AreEqual({"The Blue Tone", "1"}, {movie.Tag.Title, CStr(movie.Tag.Pictures.Length)})
         End Using
