@@ -79,6 +79,7 @@ Partial Public Class Form1
                         Dim fn As Font
                         fn = New Font("Sans Serif", 16, FontStyle.Italic)
                         lab.Font = fn
+                        lab.AutoSize = True
                         lab.ForeColor = Color.Black
 
                         'Name and Sort Movies

@@ -389,9 +389,9 @@ Partial Public Class Form1
                 Dim Client As Net.WebClient = New Net.WebClient
                 Dim imageinbytes() As Byte = Client.DownloadData(selectedimage)
                 Dim ms As New IO.MemoryStream(imageinbytes)
-                ' The Bitmap reads from the MemoryStream for its whole life, so the stream is left
+                ' The image reads from the MemoryStream for its whole life, so the stream is left
                 ' open here.
-                thumb_pic.Image = New System.Drawing.Bitmap(ms)
+                thumb_pic.Image = System.Drawing.Image.FromStream(ms)
                 thumb_pic.ImageLocation = selectedimage
 
                 Dim checkbox = New CheckBox

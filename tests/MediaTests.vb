@@ -23,6 +23,8 @@ Public Class MediaTests
         Dim thumbs = LoadFolder(form, folder, 4)
         Dim labels = form.FL.Controls.OfType(Of Label)().Select(Function(l) l.Text).ToList()
         CollectionAssert.AreEqual({"- A -", "- B -", "- C -", "- B -"}, labels)
+        ' Mono draws no text in a label lower than one line of its font.
+        Assert.IsTrue(form.FL.Controls.OfType(Of Label)().All(Function(l) l.Height >= l.Font.Height), "a label fits its line")
         Dim beta As PictureBox = thumbs.Single(Function(p) p.Name = Path.Combine(folder, "Beta.mp4"))
         Assert.AreEqual("Beta.mp4" & vbLf & "Size: 10.8 KB" & vbLf & "Duration: 00:00:02" & vbLf & vbLf & "-Double Click to Play" & vbLf & vbLf & "-Right Click for More...",
                         form.thumb_tip.GetToolTip(beta))

@@ -51,6 +51,8 @@ Public Class WebTests
         LoadFolder(form, folder, 4)
         Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith("alpha.mp3")), "OnClick", EventArgs.Empty)
         Raise(Found().Single(), "OnClick", EventArgs.Empty)
+        ' The user's next action repaints the preview, which the audio file's bytes must leave as it was.
+        form.thumb_pic.Refresh()
         Assert.AreEqual({"Signal Tones", "Harbour Lights", "Night Ferry", "03", "Synth-Pop", "2008"},
                         {form.M_Album_Artist.Text, form.M_Name.Text, form.M_Album.Text, form.M_Track1.Text, form.M_Genre.Text, form.M_Year.Text})
         Assert.AreEqual("Harbour Lights is the third track of Signal Tones' album Night Ferry & its single.", form.M_Comments.Text)

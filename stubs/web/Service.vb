@@ -4,7 +4,8 @@
 ' that its answers link to. It is an HTTP proxy on 127.0.0.1: the program reaches it through the
 ' http_proxy setting, and each request is answered by its Host from catalogue.json beside it. https
 ' comes as CONNECT and is answered with a certificate for its host from a CA of the service's own
-' (ca.crt beside the service, which the start command makes Mono trust).
+' (ca.crt beside the service, also served at http://127.0.0.1:<port>/ca.crt, which the start command
+' makes Mono trust).
 Imports System.IO
 Imports System.IO.Compression
 Imports System.Net
@@ -166,6 +167,9 @@ Public Module Service
                     Return New Answer("text/html; charset=utf-8", "<html><body><img class=""cursor-default"" src=""http://www.imdb.com/images/" & movie.Imdb & ".png"" /></body></html>")
                 End If
                 If movie IsNot Nothing AndAlso segments(0) = "images" Then Return Picture(movie.Color, If(segments(1).Contains("-small"), 67, 200), If(segments(1).Contains("-small"), 98, 300))
+            Case "127.0.0.1"
+                ' The CA that signs this service's https answers, for the start command to trust.
+                If target.AbsolutePath = "/ca.crt" Then Return New Answer("application/x-pem-file", authority.ExportCertificatePem())
             Case "www.licensing.example", "www.vendor.example"
                 ' The licence server's stand-in refuses every key: neither --REGISTERED-- nor --KEYTAKEN--.
                 If target.AbsolutePath = "/smartcoverart/authen/default.aspx" Then Return New Answer("text/html", "--NOTISSUED--")
