@@ -2,21 +2,7 @@ Imports smartcoverart.Tests.Program
 
 <TestFixture, Order(1)>
 Public Class MediaTests
-
-    Private form As Form1
-    Private folder As String
-
-    <SetUp>
-    Public Sub Start()
-        Reset()
-        form = ShowForm1()
-        folder = MediaFolder()
-    End Sub
-
-    <TearDown>
-    Public Sub Finish()
-        DropForm1()
-    End Sub
+    Inherits MediaFolderTests
 
     <Test>
     Public Sub LoadMediaShowsAThumbnailPerMediaFileWithLettersAndTooltips()
@@ -192,11 +178,11 @@ Public Class MediaTests
         Assert.AreEqual(1, Stored("DayCount"))
     End Sub
 
-    ''' <summary>Bulk Cover Mode over the loaded folder: every thumbnail gets a checked box.</summary>
-    Private Function Bulk() As List(Of CheckBox)
-        LoadFolder(form, folder, 4)
+    ''' <summary>Bulk Cover Mode over the loaded folder of count files: every thumbnail gets a checked box.</summary>
+    Private Function Bulk(Optional ByVal count As Integer = 4) As List(Of CheckBox)
+        LoadFolder(form, folder, count)
         form.BulkToolStripMenuItem.PerformClick()
-        Assert.IsTrue(Pump(Function() Thumbnails(form).Count = 4 AndAlso Thumbnails(form).All(Function(p) p.Controls.Count = 1)))
+        Assert.IsTrue(Pump(Function() Thumbnails(form).Count = count AndAlso Thumbnails(form).All(Function(p) p.Controls.Count = 1)))
         Return Thumbnails(form).Select(Function(p) CType(p.Controls(0), CheckBox)).ToList()
     End Function
 
@@ -240,9 +226,7 @@ Public Class MediaTests
         For i As Integer = 1 To 4
             File.Copy(Media("tone.mp4"), Path.Combine(folder, "More" & i & ".mp4"))
         Next
-        LoadFolder(form, folder, 8)
-        form.BulkToolStripMenuItem.PerformClick()
-        Assert.IsTrue(Pump(Function() Thumbnails(form).Count = 8 AndAlso Thumbnails(form).All(Function(p) p.Controls.Count = 1)))
+        Bulk(8)
         Drop(form.thumb_pic, Media("cover.jpg"))
         Answer("Yes")
         form.ToolStripMenuItem2.PerformClick()

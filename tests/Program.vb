@@ -143,3 +143,33 @@ Public Module Program
     End Sub
 
 End Module
+
+''' <summary>A fixture whose tests start on a first run and drop Form1 at their end.</summary>
+Public MustInherit Class FirstRunTests
+
+    <SetUp>
+    Public Sub FirstRun()
+        Reset()
+    End Sub
+
+    <TearDown>
+    Public Sub Finish()
+        DropForm1()
+    End Sub
+
+End Class
+
+''' <summary>A first run with Form1 shown and a new folder of media files.</summary>
+Public MustInherit Class MediaFolderTests
+    Inherits FirstRunTests
+
+    Protected form As Form1
+    Protected folder As String
+
+    <SetUp>
+    Public Sub Start()
+        form = ShowForm1()
+        folder = MediaFolder()
+    End Sub
+
+End Class

@@ -3,16 +3,7 @@ Imports smartcoverart.Tests.Program
 ''' <summary>The update check, skins, players, help and the demo's count.</summary>
 <TestFixture, Order(2)>
 Public Class ProgramTests
-
-    <SetUp>
-    Public Sub FirstRun()
-        Reset()
-    End Sub
-
-    <TearDown>
-    Public Sub Finish()
-        DropForm1()
-    End Sub
+    Inherits FirstRunTests
 
     Private Const UpdateOffer As String = "New Version : 1.5 --> 1.6|There is a new version of Smart Cover Art!"
 

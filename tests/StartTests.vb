@@ -2,16 +2,7 @@ Imports smartcoverart.Tests.Program
 
 <TestFixture, Order(1)>
 Public Class StartTests
-
-    <SetUp>
-    Public Sub FirstRun()
-        Program.Reset()
-    End Sub
-
-    <TearDown>
-    Public Sub Finish()
-        Program.DropForm1()
-    End Sub
+    Inherits FirstRunTests
 
     <Test>
     Public Sub FirstStartWritesTrialValuesAndShowsTheDemo()

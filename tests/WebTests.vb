@@ -3,21 +3,7 @@ Imports smartcoverart.Tests.Program
 ''' <summary>The jobs that ask the web, answered by the web stand-in (stubs/web) through http_proxy.</summary>
 <TestFixture, Order(1)>
 Public Class WebTests
-
-    Private form As Form1
-    Private folder As String
-
-    <SetUp>
-    Public Sub Start()
-        Reset()
-        form = ShowForm1()
-        folder = MediaFolder()
-    End Sub
-
-    <TearDown>
-    Public Sub Finish()
-        DropForm1()
-    End Sub
+    Inherits MediaFolderTests
 
     Private Function Found() As List(Of PictureBox)
         Return form.foundmov.Controls.OfType(Of PictureBox)().ToList()
