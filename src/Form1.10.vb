@@ -32,6 +32,7 @@ Partial Public Class Form1
         Next
 
         _currentBitmap = CType(_bmp.Clone, Bitmap)
+        _bmp.Dispose()
 
         Return _currentBitmap
 
@@ -56,17 +57,18 @@ Partial Public Class Form1
                 Dim _red As Integer = (pixelColor.R + brightness)
                 Dim _green As Integer = (pixelColor.G + brightness)
                 Dim _blue As Integer = (pixelColor.B + brightness)
-                If (_red < 0) Then _red = 1
+                If (_red < 0) Then _red = 0
                 If (_red > 255) Then _red = 255
-                If (_green < 0) Then _green = 1
+                If (_green < 0) Then _green = 0
                 If (_green > 255) Then _green = 255
-                If (_blue < 0) Then _blue = 1
+                If (_blue < 0) Then _blue = 0
                 If (_blue > 255) Then _blue = 255
                 _bmp.SetPixel(x, y, Color.FromArgb(_red, _green, _blue))
             Next y
         Next x
 
         _currentBitmap = CType(_bmp.Clone, Bitmap)
+        _bmp.Dispose()
 
         Return _currentBitmap
 
@@ -76,8 +78,14 @@ Partial Public Class Form1
         Dim VB6errlog As String = size
         Dim VB6finalstr As String = ""
         Select Case VB6errlog.Length
-            Case 6
+            Case 1 To 3
+                VB6finalstr = size & " B"
+            Case 4
                 VB6finalstr = Microsoft.VisualBasic.Left(size, 1) & " KB"
+            Case 5
+                VB6finalstr = Microsoft.VisualBasic.Left(size, 2) & " KB"
+            Case 6
+                VB6finalstr = Microsoft.VisualBasic.Left(size, 3) & " KB"
             Case 7
                 VB6finalstr = Microsoft.VisualBasic.Left(size, 1) & " MB"
             Case 8
@@ -180,10 +188,9 @@ Partial Public Class Form1
 
     Private Sub CoverAndMetadataToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CoverAndMetadataToolStripMenuItem.Click
         TabControler.SelectTab(0)
-        ' Set before the stopworking check and cleared only at the end of DoWork, so it stays set
-        ' until a run finishes.
-        covermetadata = True
+        ' Set only when a run starts, and cleared at the end of DoWork.
         If Not stopworking Then
+            covermetadata = True
             ToolStripMenuItem2.Enabled = False
             BackgroundWorker3.RunWorkerAsync()
         End If
@@ -209,9 +216,8 @@ Partial Public Class Form1
                 selectname = fileopen.Name
 
 
-                ' The check is case-sensitive and matches anywhere in the path, so ".MP3" takes
-                ' the film branch.
-                If selectname.Contains(".mp3") Or selectname.Contains(".m4a") Then
+                ' The extension decides, in any case: ".MP3" is audio too.
+                If LCase(selectname).EndsWith(".mp3") Or LCase(selectname).EndsWith(".m4a") Then
                     AutoAudio = True
                     AcoustID(selectname)
                     ' Any one non-empty result is enough to queue the file.
@@ -220,8 +226,13 @@ Partial Public Class Form1
                         Dim rectangle As System.Drawing.Rectangle = CType(FL.Controls.Item(count), PictureBox).ClientRectangle
                         rectangle.Inflate(0, 0)
                         ' The border is drawn straight onto the control, outside its Paint
-                        ' handling, so a repaint clears it.
-                        ControlPaint.DrawBorder(CType(FL.Controls.Item(count), PictureBox).CreateGraphics, rectangle, Color.Red, ButtonBorderStyle.Solid)
+                        ' handling, so a repaint clears it. It is drawn on the UI thread.
+                        Dim tile As Control = FL.Controls.Item(count)
+                        Invoke(New MethodInvoker(Sub()
+                                                     Using g As Graphics = tile.CreateGraphics
+                                                         ControlPaint.DrawBorder(g, rectangle, Color.Red, ButtonBorderStyle.Solid)
+                                                     End Using
+                                                 End Sub))
                         addborder.Add(count)
                     End If
                     ' Reset after every file so one file's results never carry over to the next.
@@ -235,36 +246,36 @@ Partial Public Class Form1
                     Me.Name = selectname
                     Me.Name = System.IO.Path.GetFileName(Me.Name)
                     ' For example, "C:\Movies\The Matrix.avi" becomes "The Matrix". A name without
-                    ' a dot makes LastIndexOf return -1 and Substring throw. That happens outside
-                    ' the Try, as do the requests below, so the exception ends the run and
-                    ' covermetadata is not reset.
-                    Me.Name = Me.Name.ToString.Substring(0, Me.Name.ToString.LastIndexOf("."))
-
-                    ' Spaces become "+", so "The Matrix" is sent as "The+Matrix".
-                    Dim WebPageAddress As String = "http://www.imdb.com/find?ref_=nv_sr_fn&q=" & Replace(Me.Name, " ", "+", 1, -1, CompareMethod.Binary) & "&s=all"
-                    'here, the request is created
-                    Dim Req As WebRequest = WebRequest.Create(WebPageAddress)
-
-                    'the response is retrieved
-                    Dim Resp As WebResponse = Req.GetResponse()
-                    'a reader is assigned (and UTF-8 is set as default)
-                    Dim Stream As Stream = Resp.GetResponseStream()
-                    Dim Encode As Encoding = Encoding.GetEncoding("utf-8")
-                    Dim Read As New StreamReader(Stream, Encode)
-                    'string that will hold the source code
-                    Dim Text As String
-                    'set the text to the stream and close the stream
-                    Text = Read.ReadToEnd()
-                    Read.Close()
-
-                    Req.Abort()
-                    Resp.Close()
-
-                    ' The scrape uses three pages: search results, then the first title link after
-                    ' the "Titles" heading, then the poster link, then that page's image src. A
-                    ' missing marker makes an index (1) lookup throw, and the empty Catch skips
-                    ' the file without queuing it.
+                    ' a dot makes LastIndexOf return -1 and Substring throw; that, like a failed
+                    ' request below, lands in the Catch, which skips the file without queuing it.
                     Try
+                        Me.Name = Me.Name.ToString.Substring(0, Me.Name.ToString.LastIndexOf("."))
+
+                        ' The name is URL-encoded: spaces become "+", so "The Matrix" is sent as
+                        ' "The+Matrix", and "&" or "#" stay part of the name.
+                        Dim WebPageAddress As String = "http://www.imdb.com/find?ref_=nv_sr_fn&q=" & System.Web.HttpUtility.UrlEncode(Me.Name) & "&s=all"
+                        'here, the request is created
+                        Dim Req As WebRequest = WebRequest.Create(WebPageAddress)
+
+                        'the response is retrieved
+                        Dim Resp As WebResponse = Req.GetResponse()
+                        'a reader is assigned (and UTF-8 is set as default)
+                        Dim Stream As Stream = Resp.GetResponseStream()
+                        Dim Encode As Encoding = Encoding.GetEncoding("utf-8")
+                        Dim Read As New StreamReader(Stream, Encode)
+                        'string that will hold the source code
+                        Dim Text As String
+                        'set the text to the stream and close the stream
+                        Text = Read.ReadToEnd()
+                        Read.Close()
+
+                        Req.Abort()
+                        Resp.Close()
+
+                        ' The scrape uses three pages: search results, then the first title link
+                        ' after the "Titles" heading, then the poster link, then that page's image
+                        ' src. A missing marker makes an index (1) lookup throw, and the empty Catch
+                        ' skips the file without queuing it.
                         Dim stuff As String = "</a>Titles</h3>"
                         Dim lol As String() = Split(Text, stuff, , CompareMethod.Binary)
                         Dim lols As String() = Split(lol(1), "a href=", , CompareMethod.Binary)
@@ -325,7 +336,12 @@ Partial Public Class Form1
                             End If
                             Dim rectangle As System.Drawing.Rectangle = CType(FL.Controls.Item(count), PictureBox).ClientRectangle
                             rectangle.Inflate(0, 0)
-                            ControlPaint.DrawBorder(CType(FL.Controls.Item(count), PictureBox).CreateGraphics, rectangle, Color.Red, ButtonBorderStyle.Solid)
+                            Dim tile As Control = FL.Controls.Item(count)
+                            Invoke(New MethodInvoker(Sub()
+                                                         Using g As Graphics = tile.CreateGraphics
+                                                             ControlPaint.DrawBorder(g, rectangle, Color.Red, ButtonBorderStyle.Solid)
+                                                         End Using
+                                                     End Sub))
                             addborder.Add(count)
                         End If
                     Catch

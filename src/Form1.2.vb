@@ -288,9 +288,9 @@ Partial Public Class Form1
 
         directfile = CType(e.Data.GetData(DataFormats.FileDrop), String())
 
-        ' Only the first dropped file is checked, and the match is Contains in lower or upper case
-        ' only, so ".Jpg" is refused while "a.jpg.txt" passes.
-        If directfile(0).Contains(".jpg") Or directfile(0).Contains(".png") Or directfile(0).Contains(".jpeg") Or directfile(0).Contains(".JPG") Or directfile(0).Contains(".PNG") Or directfile(0).Contains(".JPEG") Then
+        ' Only the first dropped file is checked, by its extension in any case: ".Jpg" passes and
+        ' "a.jpg.txt" is refused.
+        If LCase(directfile(0)).EndsWith(".jpg") Or LCase(directfile(0)).EndsWith(".png") Or LCase(directfile(0)).EndsWith(".jpeg") Then
             Image_Thumb_Click(sender, e)
         Else
 
@@ -381,8 +381,13 @@ Partial Public Class Form1
             Dim sflder As Object = shellApp.NameSpace(appstart & "\av.zip")
 
 
-            ' Option 4 hides the shell's progress dialog.
+            ' Option 4 hides the shell's progress dialog. The shell copies on a thread of its own, so
+            ' the archive keeps its .zip name until the chosen skin has arrived (at most 30 s).
             sfolder2.CopyHere(sflder.Items, 4)
+            For wait As Integer = 1 To 300
+                If File.Exists(appstart & "\Skin\" & loadskin & ".skf") Then Exit For
+                Thread.Sleep(100)
+            Next
 
 
             'un zipped newskin

@@ -58,8 +58,8 @@ Partial Public Class Form1
 
             End If
 
-            'Sort the list
-            mediaFiles.Sort()
+            'Sort the list by file name, the name the letter headers below are taken from
+            mediaFiles = New ArrayList(mediaFiles.Cast(Of String).OrderBy(Function(f) Path.GetFileName(f)).ToArray())
 
             Dim ic As Integer = 0
             cD = String.Empty
@@ -238,9 +238,9 @@ Partial Public Class Form1
         If FD.ShowDialog <> Windows.Forms.DialogResult.Cancel Then
             Try
 
-                ' The encoder follows the image's own format, not the .jpg extension from the
-                ' filter. With no image loaded, the error is swallowed.
-                thumb_pic.Image.Save(FD.FileName)
+                ' Written as a JPEG, as the filter offers. With no image loaded, the error is
+                ' swallowed.
+                thumb_pic.Image.Save(FD.FileName, ImageFormat.Jpeg)
 
             Catch
             End Try
@@ -293,10 +293,9 @@ Partial Public Class Form1
                         thumb_pic.SizeMode = PictureBoxSizeMode.Zoom
 
 
-                        ' This is a case-sensitive match anywhere in the full path, so ".MP3" is
-                        ' not treated as audio. Audio files get no name lookup, only a reflected
-                        ' copy in foundmov that opens the suggestions.
-                        If selectname.Contains(".mp3") Or selectname.Contains(".m4a") Then
+                        ' The extension decides, in any case. Audio files get no name lookup, only
+                        ' a reflected copy in foundmov that opens the suggestions.
+                        If LCase(selectname).EndsWith(".mp3") Or LCase(selectname).EndsWith(".m4a") Then
                             'If image was a mp3 reset back to an image
                             namelookup.Enabled = False
                             'Add it back
@@ -339,7 +338,7 @@ Partial Public Class Form1
 
             Else 'if found is True - selected cover image
 
-                If selectname.Contains(".mp3") Or selectname.Contains(".m4a") Then
+                If LCase(selectname).EndsWith(".mp3") Or LCase(selectname).EndsWith(".m4a") Then
 
                     Try
 
@@ -351,8 +350,9 @@ Partial Public Class Form1
                         ' The download runs on the UI thread and blocks it until the image
                         ' arrives.
                         Dim bytes1() As Byte = wc1.DownloadData(tlink)
-                        ' The stream stays open because a Bitmap built from a stream needs it for
-                        ' as long as the Bitmap lives.
+                        wc1.Dispose()
+                        ' The streams stay open because a Bitmap built from a stream needs it for
+                        ' as long as the Bitmap lives; each Bitmap reads a stream of its own.
                         Dim ms1 As New MemoryStream(bytes1)
                         inetpic.Image = DrawReflection(New Bitmap(ms1), Color.Black)
                         inetpic.Name = selectname
@@ -360,7 +360,7 @@ Partial Public Class Form1
                         inetpic.Size = New System.Drawing.Size(150, 200)
 
                         thumb_tip.SetToolTip(inetpic, "Click to Select this or Other Images and Metadata")
-                        thumb_pic.Image = New Bitmap(ms1)
+                        thumb_pic.Image = New Bitmap(New MemoryStream(bytes1))
                         thumb_pic.SizeMode = PictureBoxSizeMode.Zoom
 
                         Dim cb As New CheckBox
@@ -413,6 +413,7 @@ Partial Public Class Form1
                         ' The earlier cover is downloaded again on every click. Nothing is cached.
                         Dim wc As New WebClient
                         Dim bytes() As Byte = wc.DownloadData(tlink)
+                        wc.Dispose()
                         Dim ms As New MemoryStream(bytes)
 
                         thumb_pic.Image = New Bitmap(ms)
@@ -441,7 +442,7 @@ Partial Public Class Form1
             populatedata(selectname)
 
             ' Audio files stop here, so no web lookup is queued for them.
-            If selectname.Contains(".mp3") Or selectname.Contains(".m4a") Then
+            If LCase(selectname).EndsWith(".mp3") Or LCase(selectname).EndsWith(".m4a") Then
                 Return
             End If
 

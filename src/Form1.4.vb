@@ -14,7 +14,8 @@ Partial Public Class Form1
             If InStr(holdmeta(ms), "MARK|") = 0 Then
                 markeropt = -1
             End If
-            ' This is a substring match, and only the first matching entry is used.
+            ' This is a substring match, and only the first matching entry is used. Its fields are
+            ' shown in place of the file's tags, which are then not read.
             If InStr(holdmeta(ms), MEDIAselectname) > 0 Then
                 clearfields()
                 Dim holdarray() As String = Split(holdmeta(ms), "|")
@@ -25,14 +26,14 @@ Partial Public Class Form1
                 GBINFO.Enabled = False
                 GBVIDEO.Enabled = True
 
-                Exit For
+                Exit Sub
             End If
         Next
 
         ' Mid is one-based and LastIndexOf is zero-based, so +2 starts just after the dot: "a.mp3"
-        ' gives index 1, start 3, "mp3". Only three characters are taken and the compare is
-        ' case-sensitive, so ".MP3" goes to the else branch.
-        Dim extension As String = Mid(MEDIAselectname, MEDIAselectname.LastIndexOf(".") + 2, 3)
+        ' gives index 1, start 3, "mp3". Only three characters are taken, in lower case, so ".MP3"
+        ' is an mp3 too.
+        Dim extension As String = Mid(MEDIAselectname, MEDIAselectname.LastIndexOf(".") + 2, 3).ToLower
         If extension = "mp3" Then
             clearfields()
             Try
@@ -95,6 +96,8 @@ Partial Public Class Form1
             End With
             ' ReadToEnd blocks until atomicparsley closes its output.
             Dim output As String = atomicParsley.StandardOutput.ReadToEnd()
+            atomicParsley.WaitForExit()
+            atomicParsley.Dispose()
             Dim info As String() = Split(output, "Atom")
 
             For Each line As String In info
@@ -268,7 +271,7 @@ Partial Public Class Form1
                 Else
                     name = name & addon
                 End If
-                Dim sitetovisit As String = "http://www.google.com/search?hl=en&biw=1107&bih=796&gbv=2&tbm=isch&sa=1&q=" & Replace(name, " ", "+") & "&aq=f&aqi=&aql=&oq="
+                Dim sitetovisit As String = "http://www.google.com/search?hl=en&biw=1107&bih=796&gbv=2&tbm=isch&sa=1&q=" & System.Web.HttpUtility.UrlEncode(name) & "&aq=f&aqi=&aql=&oq="
                 wb1.Navigate(sitetovisit)
                 artwork.Controls.Clear()
             Catch
@@ -300,7 +303,8 @@ Partial Public Class Form1
                 ' RunWorkerAsync throws while a previous run is still busy, and that is swallowed,
                 ' so no new thumbnails are added.
                 artcount = 0
-                BackgroundWorker4.RunWorkerAsync()
+                ' The worker gets a copy of the links, which a new search may clear meanwhile.
+                BackgroundWorker4.RunWorkerAsync(holdarray.Clone())
             Catch
             End Try
         End If
@@ -309,7 +313,8 @@ Partial Public Class Form1
 
     Private Sub BackgroundWorker4_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker4.DoWork
         Try
-            For t As Integer = 0 To holdarray.Count - 1
+            Dim links As ArrayList = e.Argument
+            For t As Integer = 0 To links.Count - 1
                 artcount = artcount + 1
 
                 ' With nag set, the eleventh link ends the run, so the demo shows at most ten
@@ -319,7 +324,7 @@ Partial Public Class Form1
                     BackgroundWorker4.CancelAsync()
                     Exit Sub
                 End If
-                Dim path As String = holdarray(t)
+                Dim path As String = links(t)
                 Dim pic As New PictureBox
                 Try
                     pic.ImageLocation = path
@@ -410,7 +415,7 @@ Partial Public Class Form1
             End Try
             ' Audio files go to AcoustID for identification instead of being treated as plain
             ' images.
-            If InStr(selectedimage, ".mp3") > 0 Or InStr(selectedimage, ".m4a") > 0 Then
+            If LCase(selectedimage).EndsWith(".mp3") Or LCase(selectedimage).EndsWith(".m4a") Then
                 AudioID = False
                 AcoustID(selectedimage)
             End If
@@ -489,7 +494,9 @@ Partial Public Class Form1
                 Dim pic As PictureBox = FL.Controls.Item(addborder(t))
                 Dim rect As Rectangle = FL.Controls.Item(addborder(t)).ClientRectangle
                 rect.Inflate(0, 0)
-                ControlPaint.DrawBorder(FL.Controls.Item(addborder(t)).CreateGraphics, rect, Color.Red, ButtonBorderStyle.Solid)
+                Using g As Graphics = FL.Controls.Item(addborder(t)).CreateGraphics
+                    ControlPaint.DrawBorder(g, rect, Color.Red, ButtonBorderStyle.Solid)
+                End Using
             Catch
             End Try
         Next

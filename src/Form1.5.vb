@@ -154,7 +154,9 @@ Partial Public Class Form1
 
 
             ' A bulk save replaces every earlier single-file mark with one image and one set of
-            ' details for the checked files.
+            ' details for the checked files. The earlier marks are kept aside in case no image is
+            ' selected.
+            Dim keptart As New ArrayList(holdart), keptmeta As New ArrayList(holdmeta)
             holdart.Clear()
             holdmeta.Clear()
 
@@ -172,6 +174,8 @@ Partial Public Class Form1
                                 holdmeta.Add("MARK|" & FL.Controls.Item(i).Name & "|" & M_Name.Text & "|" & M_Artist.Text & "|" & M_Year.Text & "|" & M_Album_Artist.Text & "|" & M_Track1.Text & "|" & M_Album.Text & "|" & M_Disk1.Text & "|" & M_Grouping.Text & "|" & M_BPM.Text & "|" & M_Composer.Text & "|" & M_Comments.Text & "|" & M_Genre.Text & "|" & M_Show.Text & "|" & M_SeasonNum.Text & "|" & M_EpisodeID.Text & "|" & M_EpisodeNum.Text & "|" & M_Description.Text)
                             Else
                                 '/////NO ARTWORK SO EXIT THE SAVE BULK AND TELL THEM TO SELECT OR DROP AN IMAGE
+                                holdart.AddRange(keptart)
+                                holdmeta.AddRange(keptmeta)
                                 MsgBox("Please select a new poster image or drag and drop an image.", MsgBoxStyle.Exclamation, "No image selected")
                                 Me.ToolStripMenuItem2.Enabled = True
                                 Exit Sub

@@ -49,6 +49,7 @@ Partial Public Class Form1
             Catch ex As Exception
                 ' If the download fails, hold(0) is treated as a local file. If that file does not
                 ' exist either, blank.jpg from appstart is used, so a picture path is always set.
+                webClient.Dispose()
                 tempimageloc = hold(0)
                 If FileIO.FileSystem.FileExists(hold(0)) = False Then
                     tempimageloc = IO.Path.Combine(appstart, "blank.jpg")
@@ -57,13 +58,16 @@ Partial Public Class Form1
             End Try
 
             ' LastIndexOf is 0-based and Mid is 1-based, so +2 lands on the first character after
-            ' the last dot. "song.mp3" gives "mp3". The match is case-sensitive, so "song.MP3"
-            ' goes to Case Else.
-            Select Case Mid(hold(1), hold(1).LastIndexOf(".") + 2, 3)
+            ' the last dot. "song.mp3" and "song.MP3" give "mp3".
+            Select Case Mid(hold(1), hold(1).LastIndexOf(".") + 2, 3).ToLower
                 Case "mp3"
                     If livestatus.Visible = False Then livestatus.Visible = True
 
-                    currentpic.Image = New Bitmap(tempimageloc)
+                    ' The picture is read from the file's bytes, so the file is not held open, and
+                    ' the one it replaces is released (but not the box's shared loading or error
+                    ' picture).
+                    If currentpic.Image IsNot Nothing AndAlso currentpic.Image IsNot currentpic.InitialImage AndAlso currentpic.Image IsNot currentpic.ErrorImage Then currentpic.Image.Dispose()
+                    currentpic.Image = New Bitmap(New MemoryStream(File.ReadAllBytes(tempimageloc)))
                     currentpic.ImageLocation = tempimageloc
                     mfilename.Text = hold(1).Substring(hold(1).LastIndexOf("\") + 1, hold(1).Length - hold(1).LastIndexOf("\") - 1)
                     If holdart.Count - 1 = 0 Then
@@ -96,7 +100,8 @@ Partial Public Class Form1
                         MsgBox("Following Error for file : " & hold(1) & " IS " & ex.Message & ", please correct.  Continuing", vbExclamation, "Read Error")
                     End Try
 
-                    For i = 0 To Musicinfo.ID3v23Tag.Frames.Count - 1
+                    ' Backward, so that removing a frame skips none.
+                    For i = Musicinfo.ID3v23Tag.Frames.Count - 1 To 0 Step -1
                         Try
                             If Musicinfo.ID3v23Tag.Frames.Item(i).FrameType = 6 Then Musicinfo.ID3v23Tag.Frames.RemoveAt(i)
                         Catch
@@ -170,6 +175,7 @@ Partial Public Class Form1
                             Try
                                 Musicinfo.Write()
                             Catch ex As Exception
+                                MsgBox(ex.Message, MsgBoxStyle.Critical, "Write Error")
                             End Try
                             ' Marks the file as already written so the write after this loop is
                             ' skipped.
@@ -182,26 +188,30 @@ Partial Public Class Form1
                         If Writemeta = 0 Then
                             Musicinfo.Write()
                         End If
-                    Catch
-
+                    Catch ex As Exception
+                        MsgBox(ex.Message, MsgBoxStyle.Critical, "Write Error")
                     End Try
+                    ' The picture is written, so its file is let go.
+                    theimage.Dispose()
 
+                    Dim newname As Guid = Guid.NewGuid
+
+                    Dim thing As String = newname.ToString
                     Try
-                        Dim newname As Guid = Guid.NewGuid
-
-                        Dim thing As String = newname.ToString
 
                         ' The original is renamed to a GUID name before the edited copy takes its
-                        ' path. If the copy back fails, the empty Catch leaves the original under
-                        ' that GUID name in the same folder.
+                        ' path. If the copy back fails, the Catch gives the original its name back.
                         FileIO.FileSystem.RenameFile(hold(1), thing.ToString + ".mp3")
 
                         FileIO.FileSystem.CopyFile(temploc & FileIO.FileSystem.GetName(hold(1)), hold(1), True)
 
                         ' The renamed original, in the folder of hold(1), is deleted.
                         FileIO.FileSystem.DeleteFile(IO.Path.Combine(IO.Path.GetDirectoryName(hold(1)), thing.ToString + ".mp3"), FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
-                    Catch
-
+                    Catch ex As Exception
+                        If FileIO.FileSystem.FileExists(hold(1)) = False And FileIO.FileSystem.FileExists(IO.Path.Combine(IO.Path.GetDirectoryName(hold(1)), thing.ToString + ".mp3")) Then
+                            FileIO.FileSystem.RenameFile(IO.Path.Combine(IO.Path.GetDirectoryName(hold(1)), thing.ToString + ".mp3"), FileIO.FileSystem.GetName(hold(1)))
+                        End If
+                        MsgBox(ex.Message, MsgBoxStyle.Critical, "Write Error")
                     End Try
 
                 Case Else
@@ -344,7 +354,7 @@ Partial Public Class Form1
                     If killjob = True Then Exit For
                     'Write as normal first, plus other changes
                     Dim hold() As String = Split(holdmeta(meh), "|")
-                    Dim filecase As String = Mid(hold(1), hold(1).LastIndexOf(".") + 2, 3)
+                    Dim filecase As String = Mid(hold(1), hold(1).LastIndexOf(".") + 2, 3).ToLower
 
                     Select Case filecase
                         Case "mp3"
@@ -391,9 +401,13 @@ Partial Public Class Form1
 
                                 End Try
 
-                                If hold(4) <> "" Then
-                                    .Year = CShort(hold(4))
-                                End If
+                                Try
+                                    If hold(4) <> "" Then
+                                        .Year = CShort(hold(4))
+                                    End If
+                                Catch
+
+                                End Try
                             End With
 
                             Try

@@ -45,7 +45,8 @@ Partial Public Class Form1
                 worker.ReportProgress(20, New ControlWithText(mfilename, ""))
                 worker.ReportProgress(30, New ControlWithText(wmetadata, ""))
                 worker.ReportProgress(50, New ControlWithText(wartwork, ""))
-                currentpic.ImageLocation = ""
+                ' Controls are changed on the UI thread, which owns them.
+                Invoke(New MethodInvoker(Sub() currentpic.ImageLocation = ""))
                 If (processarray.Count - 1 = 0) Then
                     worker.ReportProgress(10, New ControlWithText(countdown, CStr(x + 1) & " of 1"))
                 Else
@@ -70,7 +71,12 @@ Partial Public Class Form1
                     ' This relies on the artwork option being part 2. Substring(8) drops "artwork
                     ' " (seven letters and a space), so artwork "C:\a.jpg" becomes C:\a.jpg.
                     output = Replace(tagsplit(2).Substring(8, tagsplit(2).Length - 8), """", "").Trim
-                    currentpic.Image = New Bitmap(output)
+                    ' Read from the file's bytes, so the file is not held open; the picture it
+                    ' replaces is released (but not the box's shared loading or error picture).
+                    Invoke(New MethodInvoker(Sub()
+                                                 If currentpic.Image IsNot Nothing AndAlso currentpic.Image IsNot currentpic.InitialImage AndAlso currentpic.Image IsNot currentpic.ErrorImage Then currentpic.Image.Dispose()
+                                                 currentpic.Image = New Bitmap(New MemoryStream(File.ReadAllBytes(output)))
+                                             End Sub))
                     worker.ReportProgress(50, New ControlWithText(wartwork, "Yes"))
                 Else
                     worker.ReportProgress(50, New ControlWithText(wartwork, "No"))
@@ -121,6 +127,8 @@ Partial Public Class Form1
                     ' ReadToEnd blocks until the program closes its output, so files are tagged
                     ' strictly one at a time.
                     output = atomicparslyprocess.StandardOutput.ReadToEnd
+                    atomicparslyprocess.WaitForExit()
+                    atomicparslyprocess.Dispose()
 
                     If InStr(output, "100%") > 0 Then
                     End If
@@ -199,7 +207,9 @@ Partial Public Class Form1
                 Dim r As Rectangle
                 r = CType(FL.Controls.Item(x), PictureBox).ClientRectangle
                 r.Inflate(0, 0)
-                ControlPaint.DrawBorder(CType(FL.Controls.Item(x), PictureBox).CreateGraphics(), r, Color.White, ButtonBorderStyle.Solid)
+                Using g As Graphics = CType(FL.Controls.Item(x), PictureBox).CreateGraphics()
+                    ControlPaint.DrawBorder(g, r, Color.White, ButtonBorderStyle.Solid)
+                End Using
             Catch : End Try
         Next
         addborder.Clear()
@@ -251,8 +261,9 @@ Partial Public Class Form1
                 tagInfo = New FileInfo(element)
                 Try
                     ' Percent is temp size over original size. Example: 500,000,000 written of
-                    ' 1,000,000,000 shows 50%.
-                    Me.ProgressBar.Value = CInt(tagInfo.Length)
+                    ' 1,000,000,000 shows 50%. The bar shows the same share of its maximum, and is
+                    ' full once the temp file is as large as the original.
+                    Me.ProgressBar.Value = CInt(Math.Min(tagInfo.Length / currentfilesize, 1) * Me.ProgressBar.Maximum)
                     If Val(currentfilesize) > 2000000000 Then
                         Dim percent As ULong = CULng(((tagInfo.Length / currentfilesize) * 100))
                         lblpercent.Text = CStr(percent) & "%"
@@ -302,8 +313,8 @@ Partial Public Class Form1
         contents.Clear()
         Dim theload As Label
         Dim strURL As String = String.Empty
-        ' Only spaces are turned into "+". Other characters go into the query as typed.
-        strURL = "https://itunes.apple.com/search?term=" & Replace(LookupName, " ", "+") & "&entity=movie"
+        ' The title is URL-encoded, so spaces become "+" and "&", "#" or "+" stay part of the term.
+        strURL = "https://itunes.apple.com/search?term=" & System.Web.HttpUtility.UrlEncode(LookupName) & "&entity=movie"
         Dim html As String = String.Empty
         Try
 
@@ -316,8 +327,8 @@ Partial Public Class Form1
             objWebRequest = Net.WebRequest.Create(strURL)
             objWebResponse = objWebRequest.GetResponse
             objStream = objWebResponse.GetResponseStream
-            ' Code page 0 selects the system's default ANSI encoding for reading the response.
-            encode = System.Text.Encoding.GetEncoding(0)
+            ' The search answers in UTF-8.
+            encode = System.Text.Encoding.UTF8
             objStreamReader = New IO.StreamReader(objStream, encode)
             html = objStreamReader.ReadToEnd
             objStreamReader.Close()

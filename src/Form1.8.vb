@@ -209,7 +209,9 @@ Partial Public Class Form1
                 Next
 
                 Try
-                    Dim myState As String = "Archivist"
+                    ' The worker gets the title and the link as they are now: it reads no control,
+                    ' and a title clicked during the download changes neither.
+                    Dim myState As String() = {TrackName, previewlinkmedia}
 
                     ThreadPool.QueueUserWorkItem(AddressOf loadmedia, myState)
                     Thread.Sleep(50)
@@ -219,17 +221,17 @@ Partial Public Class Form1
         End If
 
     End Sub
-    Public Sub loadmedia()
+    Public Sub loadmedia(ByVal myState As Object)
         Try
 
             Dim myWebClient As New WebClient
 
 
-            Dim itunespathmedia As String = MovieTrailer + PreviewFileName(previewlinkmedia)
-            myWebClient.DownloadFile(previewlinkmedia, itunespathmedia)
+            Dim itunespathmedia As String = MovieTrailer + PreviewFileName(myState(1))
+            myWebClient.DownloadFile(myState(1), itunespathmedia)
             myWebClient.Dispose()
 
-            Dim TrackName As String = M_Name.Text
+            Dim TrackName As String = myState(0)
             Dim nameconv As String = String.Empty
             For i = 1 To CStr(TrackName).Length
 
@@ -308,6 +310,8 @@ Partial Public Class Form1
                 .Start()
             End With
             Dim result As String = proc.StandardOutput.ReadToEnd
+            proc.WaitForExit()
+            proc.Dispose()
             Dim tokens1 As String() = Split(result, "DURATION=")
 
             Dim tokens As String() = Split(tokens1(1), "FINGERPRINT=")
@@ -315,10 +319,10 @@ Partial Public Class Form1
 
 
 
-            Dim request As WebRequest = WebRequest.Create("http://api.acoustid.org/v2/lookup?client=YOUR_ACOUSTID_CLIENT_KEY&meta=recordings+compress&format=xml&duration=" & tokens(0) & "&fingerprint=" & tokens(1))
+            Dim request As WebRequest = WebRequest.Create("http://api.acoustid.org/v2/lookup?client=YOUR_ACOUSTID_CLIENT_KEY&meta=recordings+compress&format=xml&duration=" & tokens(0).Trim & "&fingerprint=" & tokens(1).Trim)
             Dim response As WebResponse = request.GetResponse()
             Dim dataStream As Stream = response.GetResponseStream()
-            Dim encode As System.Text.Encoding = System.Text.Encoding.GetEncoding(0)
+            Dim encode As System.Text.Encoding = System.Text.Encoding.UTF8
             Dim reader As New StreamReader(dataStream, encode)
             Dim responseFromServer As String = reader.ReadToEnd()
             reader.Close()
@@ -339,7 +343,7 @@ Partial Public Class Form1
             End Try
 
             If AutoAudio = True And tokens2.Length > 1 Then
-                Dim urlaudio1 As String = "http://ws.audioscrobbler.com/2.0/?method=track.getinfo&api_key=YOUR_LASTFM_API_KEY&artist=" & Replace(tokens20(0), ChrW(34), "") & "&track=" & Replace(tokens10(0), ChrW(34), "") & "&autocorrect[0|1]"
+                Dim urlaudio1 As String = "http://ws.audioscrobbler.com/2.0/?method=track.getinfo&api_key=YOUR_LASTFM_API_KEY&artist=" & HttpUtility.UrlEncode(Replace(tokens20(0), ChrW(34), "")) & "&track=" & HttpUtility.UrlEncode(Replace(tokens10(0), ChrW(34), "")) & "&autocorrect=1"
                 AA_AlbumArtist = Replace(tokens20(0), ChrW(34), "")
                 AA_Name = Replace(tokens10(0), ChrW(34), "")
                 xmlreadmore(urlaudio1)
@@ -352,7 +356,7 @@ Partial Public Class Form1
                         M_Album_Artist.Text = tokens20(0).ToString()
                         M_Name.Text = tokens10(0).ToString()
                     End If
-                    Dim urlaudio As String = "http://ws.audioscrobbler.com/2.0/?method=track.getinfo&api_key=YOUR_LASTFM_API_KEY&artist=" & Replace(tokens20(0), ChrW(34), "") & "&track=" & Replace(tokens10(0), ChrW(34), "") & "&autocorrect[0|1]"
+                    Dim urlaudio As String = "http://ws.audioscrobbler.com/2.0/?method=track.getinfo&api_key=YOUR_LASTFM_API_KEY&artist=" & HttpUtility.UrlEncode(Replace(tokens20(0), ChrW(34), "")) & "&track=" & HttpUtility.UrlEncode(Replace(tokens10(0), ChrW(34), "")) & "&autocorrect=1"
                     If AudioID = False Then
                         Dim mes As String = tokens20(0) + " " + tokens10(0) + ".mp3"
                         thumb_artwork(mes)

@@ -32,7 +32,7 @@ Partial Public Class Form1
                 AutoAudioImage = CoverSplit(0)
             End If
             Try
-                For i As Integer = 0 To thumb_pic.Controls.Count - 1
+                For i As Integer = thumb_pic.Controls.Count - 1 To 0 Step -1
                     If AudioID = False Then
                         thumb_pic.Controls.RemoveAt(i)
                     End If
@@ -103,9 +103,10 @@ Partial Public Class Form1
             Dim keepgenre As Integer = 0
             If InStr(M_Genre.Text, "-") > 0 Or InStr(MovieGenre, "-") > 0 Then
                 keepgenre = 1
-                Dim dSplit() As String
-                If InStr(M_Genre.Text, "-") > 0 Then
-                    dSplit = Split(M_Genre.Text, "-")
+                ' In auto-audio mode the genre found is in MovieGenre, not in the box.
+                Dim dSplit() As String = Split(M_Genre.Text, "-")
+                If AutoAudio = True Then
+                    dSplit = Split(MovieGenre, "-")
                 End If
                 If dSplit.Length = 1 Then
                     If AudioID = False And AutoAudio = False Then
@@ -125,11 +126,11 @@ Partial Public Class Form1
                 End If
             End If
 
-            If InStr(M_Genre.Text, " ") > 0 Or InStr(MovieGenre, "-") > 0 Then
+            If InStr(M_Genre.Text, " ") > 0 Or InStr(MovieGenre, " ") > 0 Then
                 keepgenre = 1
-                Dim dSplit() As String
-                If InStr(M_Genre.Text, " ") > 0 Then
-                    dSplit = Split(M_Genre.Text, " ")
+                Dim dSplit() As String = Split(M_Genre.Text, " ")
+                If AutoAudio = True Then
+                    dSplit = Split(MovieGenre, " ")
                 End If
                 If dSplit.Length = 1 Then
                     If AudioID = False And AutoAudio = False Then
@@ -424,6 +425,10 @@ Partial Public Class Form1
             Next
         Next
         GFX.DrawImage(ReflectImg, 0, img.Height)
+        GFX.Dispose()
+        Brush.Dispose()
+        Bitm.Dispose()
+        ReflectImg.Dispose()
         Return Bot
     End Function
 

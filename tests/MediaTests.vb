@@ -8,7 +8,7 @@ Public Class MediaTests
     Public Sub LoadMediaShowsAThumbnailPerMediaFileWithLettersAndTooltips()
         Dim thumbs = LoadFolder(form, folder, 4)
         Dim labels = form.FL.Controls.OfType(Of Label)().Select(Function(l) l.Text).ToList()
-        CollectionAssert.AreEqual({"- A -", "- B -", "- C -", "- B -"}, labels)
+        CollectionAssert.AreEqual({"- A -", "- B -", "- C -"}, labels)
         ' Mono draws no text in a label lower than one line of its font.
         Assert.IsTrue(form.FL.Controls.OfType(Of Label)().All(Function(l) l.Height >= l.Font.Height), "a label fits its line")
         Dim beta As PictureBox = thumbs.Single(Function(p) p.Name = Path.Combine(folder, "Beta.mp4"))
@@ -137,21 +137,35 @@ Public Class MediaTests
     Public Sub PopulatedataReadsAStoredRecordWithOrWithoutItsMarkPrefix()
         LoadFolder(form, folder, 4)
         Dim alpha As PictureBox = Thumbnails(form).Single(Function(p) p.Name.EndsWith("alpha.mp3"))
+        Dim beta As PictureBox = Thumbnails(form).Single(Function(p) p.Name.EndsWith("Beta.mp4"))
         Raise(alpha, "OnClick", EventArgs.Empty)
+        form.M_Name.Text = "Stored Song"
         form.BTN_MARK1.PerformClick()
         Raise(alpha, "OnClick", EventArgs.Empty)
         Assert.IsTrue(form.markedon1.Visible)
+        Assert.AreEqual("Stored Song", form.M_Name.Text)
         Raise(form.markedon1, "OnClick", EventArgs.Empty)
         Raise(alpha, "OnClick", EventArgs.Empty)
         Assert.IsTrue(form.markedon1.Visible)
-        Assert.AreEqual("Tone Song", form.M_Name.Text)
+        Assert.AreEqual("Stored Song", form.M_Name.Text)
+
+        ' A video's stored record shows in place of its tags too.
+        Raise(beta, "OnClick", EventArgs.Empty)
+        form.M_Name.Text = "Stored Movie"
+        form.BTN_MARK1.PerformClick()
+        Raise(alpha, "OnClick", EventArgs.Empty)
+        Raise(beta, "OnClick", EventArgs.Empty)
+        Assert.IsTrue(form.markedon1.Visible)
+        Assert.AreEqual("Stored Movie", form.M_Name.Text)
     End Sub
 
 
     <Test>
     Public Sub SaveWritesTheQueuedCoversAndFieldsIntoTheFilesAndReloads()
+        ' An upper-case extension is an mp3 all the same.
+        File.Move(Path.Combine(folder, "alpha.mp3"), Path.Combine(folder, "alpha.MP3"))
         LoadFolder(form, folder, 4)
-        Raise(DropCover("alpha.mp3"), "OnClick", EventArgs.Empty)
+        Raise(DropCover("alpha.MP3"), "OnClick", EventArgs.Empty)
         form.M_Name.Text = "Saved Song"
         form.M_Track1.Text = "4 of 9"
         form.BTN_MARK1.PerformClick()
@@ -160,15 +174,21 @@ Public Class MediaTests
         form.M_Track1.Text = "3 of 12"
         form.M_Disk1.Text = "1 of 2"
         form.BTN_MARK1.PerformClick()
-        Save(form)
+        ' The save's worker touches the progress panel's controls only through the UI thread.
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            Save(form)
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
 
         Using movie As TagLib.File = TagLib.File.Create(Path.Combine(folder, "Beta.mp4"))
             Assert.AreEqual({"Saved Movie", "3", "12", "1", "2", "1"}, {movie.Tag.Title, CStr(movie.Tag.Track), CStr(movie.Tag.TrackCount), CStr(movie.Tag.Disc), CStr(movie.Tag.DiscCount), CStr(movie.Tag.Pictures.Length)})
         End Using
-        Using song As TagLib.File = TagLib.File.Create(Path.Combine(folder, "alpha.mp3"))
+        Using song As TagLib.File = TagLib.File.Create(Path.Combine(folder, "alpha.MP3"))
             Assert.AreEqual({"Saved Song", "4", "9", "Test Album", "1"}, {song.Tag.Title, CStr(song.Tag.Track), CStr(song.Tag.TrackCount), song.Tag.Album, CStr(song.Tag.Pictures.Length)})
         End Using
-        CollectionAssert.AreEquivalent({"alpha.mp3", "Beta.mp4", "Charlie.mp4", "notes.txt"}, Directory.GetFiles(folder).Select(Function(f) Path.GetFileName(f)))
+        CollectionAssert.AreEquivalent({"alpha.MP3", "Beta.mp4", "Charlie.mp4", "notes.txt"}, Directory.GetFiles(folder).Select(Function(f) Path.GetFileName(f)))
 
         ' The reload shows the new covers; the demo has one save fewer left (the file AtomicParsley wrote).
         Assert.IsTrue(Pump(Function() Thumbnails(form).Count = 4))
@@ -176,6 +196,31 @@ Public Class MediaTests
         Assert.Greater(reloaded.GetPixel(10, 10).R, 200)
         Assert.Less(reloaded.GetPixel(10, 10).G, 50)
         Assert.AreEqual(1, Stored("DayCount"))
+    End Sub
+
+    <Test>
+    Public Sub SaveTellsOfWhatFailsAndLosesNoFile()
+        LoadFolder(form, folder, 4)
+        ' A full date can't be an mp3's year; the other fields are written all the same.
+        Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith("alpha.mp3")), "OnClick", EventArgs.Empty)
+        form.M_Name.Text = "Dated Song"
+        form.M_Year.Text = "2008-07-27"
+        form.BTN_MARK1.PerformClick()
+        Save(form)
+        Assert.AreEqual("Dated Song 0", Title("alpha.mp3"))
+
+        ' The mp3's temp copy can't be made, so none can be copied back: the original keeps its name.
+        Dim blocked As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "temp_posters", "alpha.mp3")
+        Directory.CreateDirectory(blocked)
+        Try
+            Assert.IsTrue(Pump(Function() Thumbnails(form).Count = 4))
+            Raise(DropCover("alpha.mp3"), "OnClick", EventArgs.Empty)
+            Save(form)
+            CollectionAssert.AreEquivalent({"alpha.mp3", "Beta.mp4", "Charlie.mp4", "notes.txt"}, Directory.GetFiles(folder).Select(Function(f) Path.GetFileName(f)))
+            Assert.IsTrue(Seen.Any(Function(m) m.StartsWith("Write Error|")))
+        Finally
+            Directory.Delete(blocked)
+        End Try
     End Sub
 
     ''' <summary>Bulk Cover Mode over the loaded folder of count files: every thumbnail gets a checked box.</summary>
@@ -210,10 +255,14 @@ Public Class MediaTests
     <Test>
     Public Sub BulkSaveRefusesWithoutAnImageAndWritesNothingWhenNotConfirmed()
         Bulk()
+        Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith("alpha.mp3")), "OnClick", EventArgs.Empty)
+        form.BTN_MARK1.PerformClick()
         form.M_Name.Text = "Bulk Title"
         Answer("Yes")
         form.ToolStripMenuItem2.PerformClick()
         CollectionAssert.Contains(Seen, "No image selected|Please select a new poster image or drag and drop an image.")
+        ' The refused save keeps the fields marked before it.
+        StringAssert.StartsWith("MARK|" & Path.Combine(folder, "alpha.mp3") & "|Tone Song|", CStr(CType(Field(form, "holdmeta"), ArrayList).Cast(Of String)().Single()))
         Drop(form.thumb_pic, Media("cover.jpg"))
         Answer("No")
         form.ToolStripMenuItem2.PerformClick()

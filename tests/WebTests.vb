@@ -1,3 +1,4 @@
+Imports System.Net
 Imports smartcoverart.Tests.Program
 
 ''' <summary>The jobs that ask the web, answered by the web stand-in (stubs/web) through http_proxy.</summary>
@@ -39,7 +40,7 @@ Public Class WebTests
         Raise(Found().Single(), "OnClick", EventArgs.Empty)
         ' The user's next action repaints the preview, which the audio file's bytes must leave as it was.
         form.thumb_pic.Refresh()
-        Assert.AreEqual({"Signal Tones", "Harbour Lights", "Night Ferry", "03", "Synth-Pop", "2008"},
+        Assert.AreEqual({"Signal Tones", "Harbour Lights #3", "Night Ferry", "03", "Synth-Pop", "2008"},
                         {form.M_Album_Artist.Text, form.M_Name.Text, form.M_Album.Text, form.M_Track1.Text, form.M_Genre.Text, form.M_Year.Text})
         Assert.AreEqual("Harbour Lights is the third track of Signal Tones' album Night Ferry & its single.", form.M_Comments.Text)
         Assert.AreEqual("http://ws.audioscrobbler.com/covers/7201.png", Found().Single().Name)
@@ -49,8 +50,14 @@ Public Class WebTests
     Public Sub AutoCoverQueuesACoverPerFileAndWithMetadataTheirFieldsThenSaveWritesThem()
         File.Move(Path.Combine(folder, "Charlie.mp4"), Path.Combine(folder, "The Blue Tone.mp4"))
         LoadFolder(form, folder, 4)
-        form.CoverOnlyToolStripMenuItem.PerformClick()
-        Assert.IsTrue(Pump(Function() Not form.BackgroundWorker3.IsBusy AndAlso form.ToolStripMenuItem2.Enabled))
+        ' Beta's search, the first for a film, finds no network; the run goes on.
+        WebRequest.DefaultWebProxy = New Outage()
+        Try
+            form.CoverOnlyToolStripMenuItem.PerformClick()
+            Assert.IsTrue(Pump(Function() Not form.BackgroundWorker3.IsBusy AndAlso form.ToolStripMenuItem2.Enabled))
+        Finally
+            WebRequest.DefaultWebProxy = New WebProxy(Environment.GetEnvironmentVariable("http_proxy"))
+        End Try
         Dim blueTone As String = Path.Combine(folder, "The Blue Tone.mp4")
         Dim alpha As String = Path.Combine(folder, "alpha.mp3")
         CollectionAssert.AreEquivalent({"http://ws.audioscrobbler.com/covers/7201.png|" & alpha, "http://www.imdb.com/images/tt9100101.png|" & blueTone},
@@ -67,9 +74,24 @@ Public Class WebTests
             Assert.AreEqual({"The Blue Tone", "1"}, {movie.Tag.Title, CStr(movie.Tag.Pictures.Length)})
         End Using
         Using song As TagLib.File = TagLib.File.Create(alpha)
-            Assert.AreEqual({"Harbour Lights", "Night Ferry", "1"}, {song.Tag.Title, song.Tag.Album, CStr(song.Tag.Pictures.Length)})
+            Assert.AreEqual({"Harbour Lights #3", "Night Ferry", "Synth-Pop", "1"}, {song.Tag.Title, song.Tag.Album, song.Tag.FirstGenre, CStr(song.Tag.Pictures.Length)})
         End Using
     End Sub
+
+    ''' <summary>The web stand-in, but with no network for the searches of Beta.</summary>
+    Private Class Outage
+        Implements IWebProxy
+
+        Public Property Credentials As ICredentials Implements IWebProxy.Credentials
+
+        Public Function GetProxy(ByVal destination As Uri) As Uri Implements IWebProxy.GetProxy
+            Return New Uri(If(destination.Query.Contains("Beta"), "http://127.0.0.1:9", Environment.GetEnvironmentVariable("http_proxy")))
+        End Function
+
+        Public Function IsBypassed(ByVal host As Uri) As Boolean Implements IWebProxy.IsBypassed
+            Return False
+        End Function
+    End Class
 
     <Test>
     Public Sub RegisterAsksTheLicenceServerWhichRefusesAndAStoredKeyStillGivesTheDemo()
