@@ -226,13 +226,8 @@ Partial Public Class Form1
                         Dim rectangle As System.Drawing.Rectangle = CType(FL.Controls.Item(count), PictureBox).ClientRectangle
                         rectangle.Inflate(0, 0)
                         ' The border is drawn straight onto the control, outside its Paint
-                        ' handling, so a repaint clears it. It is drawn on the UI thread.
-                        Dim tile As Control = FL.Controls.Item(count)
-                        Invoke(New MethodInvoker(Sub()
-                                                     Using g As Graphics = tile.CreateGraphics
-                                                         ControlPaint.DrawBorder(g, rectangle, Color.Red, ButtonBorderStyle.Solid)
-                                                     End Using
-                                                 End Sub))
+                        ' handling, so a repaint clears it.
+                        DrawRedBorder(FL.Controls.Item(count), rectangle)
                         addborder.Add(count)
                     End If
                     ' Reset after every file so one file's results never carry over to the next.
@@ -336,12 +331,7 @@ Partial Public Class Form1
                             End If
                             Dim rectangle As System.Drawing.Rectangle = CType(FL.Controls.Item(count), PictureBox).ClientRectangle
                             rectangle.Inflate(0, 0)
-                            Dim tile As Control = FL.Controls.Item(count)
-                            Invoke(New MethodInvoker(Sub()
-                                                         Using g As Graphics = tile.CreateGraphics
-                                                             ControlPaint.DrawBorder(g, rectangle, Color.Red, ButtonBorderStyle.Solid)
-                                                         End Using
-                                                     End Sub))
+                            DrawRedBorder(FL.Controls.Item(count), rectangle)
                             addborder.Add(count)
                         End If
                     Catch
@@ -351,6 +341,15 @@ Partial Public Class Form1
         Next
         ' Cleared so that a later Cover Only run does not fetch metadata.
         covermetadata = False
+    End Sub
+
+    ''' <summary>Draws a red border on a thumbnail, on the UI thread that owns it.</summary>
+    Private Sub DrawRedBorder(ByVal tile As Control, ByVal rect As Rectangle)
+        Invoke(New MethodInvoker(Sub()
+                                     Using g As Graphics = tile.CreateGraphics
+                                         ControlPaint.DrawBorder(g, rect, Color.Red, ButtonBorderStyle.Solid)
+                                     End Using
+                                 End Sub))
     End Sub
     
 

@@ -63,11 +63,7 @@ Partial Public Class Form1
                 Case "mp3"
                     If livestatus.Visible = False Then livestatus.Visible = True
 
-                    ' The picture is read from the file's bytes, so the file is not held open, and
-                    ' the one it replaces is released (but not the box's shared loading or error
-                    ' picture).
-                    If currentpic.Image IsNot Nothing AndAlso currentpic.Image IsNot currentpic.InitialImage AndAlso currentpic.Image IsNot currentpic.ErrorImage Then currentpic.Image.Dispose()
-                    currentpic.Image = New Bitmap(New MemoryStream(File.ReadAllBytes(tempimageloc)))
+                    ShowCurrentPicture(tempimageloc)
                     currentpic.ImageLocation = tempimageloc
                     mfilename.Text = hold(1).Substring(hold(1).LastIndexOf("\") + 1, hold(1).Length - hold(1).LastIndexOf("\") - 1)
                     If holdart.Count - 1 = 0 Then
@@ -197,6 +193,7 @@ Partial Public Class Form1
                     Dim newname As Guid = Guid.NewGuid
 
                     Dim thing As String = newname.ToString
+                    Dim renamed As String = IO.Path.Combine(IO.Path.GetDirectoryName(hold(1)), thing.ToString + ".mp3")
                     Try
 
                         ' The original is renamed to a GUID name before the edited copy takes its
@@ -206,10 +203,10 @@ Partial Public Class Form1
                         FileIO.FileSystem.CopyFile(temploc & FileIO.FileSystem.GetName(hold(1)), hold(1), True)
 
                         ' The renamed original, in the folder of hold(1), is deleted.
-                        FileIO.FileSystem.DeleteFile(IO.Path.Combine(IO.Path.GetDirectoryName(hold(1)), thing.ToString + ".mp3"), FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                        FileIO.FileSystem.DeleteFile(renamed, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
                     Catch ex As Exception
-                        If FileIO.FileSystem.FileExists(hold(1)) = False And FileIO.FileSystem.FileExists(IO.Path.Combine(IO.Path.GetDirectoryName(hold(1)), thing.ToString + ".mp3")) Then
-                            FileIO.FileSystem.RenameFile(IO.Path.Combine(IO.Path.GetDirectoryName(hold(1)), thing.ToString + ".mp3"), FileIO.FileSystem.GetName(hold(1)))
+                        If FileIO.FileSystem.FileExists(hold(1)) = False And FileIO.FileSystem.FileExists(renamed) Then
+                            FileIO.FileSystem.RenameFile(renamed, FileIO.FileSystem.GetName(hold(1)))
                         End If
                         MsgBox(ex.Message, MsgBoxStyle.Critical, "Write Error")
                     End Try
@@ -536,6 +533,16 @@ Partial Public Class Form1
             killjob = False
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Shows a picture file in the progress panel. It is read from the file's bytes, so the file is
+    ''' not held open, and the picture it replaces is released (but not the box's shared loading or
+    ''' error picture).
+    ''' </summary>
+    Private Sub ShowCurrentPicture(ByVal picturefile As String)
+        If currentpic.Image IsNot Nothing AndAlso currentpic.Image IsNot currentpic.InitialImage AndAlso currentpic.Image IsNot currentpic.ErrorImage Then currentpic.Image.Dispose()
+        currentpic.Image = New Bitmap(New MemoryStream(File.ReadAllBytes(picturefile)))
     End Sub
 
     ''' <summary>

@@ -71,12 +71,7 @@ Partial Public Class Form1
                     ' This relies on the artwork option being part 2. Substring(8) drops "artwork
                     ' " (seven letters and a space), so artwork "C:\a.jpg" becomes C:\a.jpg.
                     output = Replace(tagsplit(2).Substring(8, tagsplit(2).Length - 8), """", "").Trim
-                    ' Read from the file's bytes, so the file is not held open; the picture it
-                    ' replaces is released (but not the box's shared loading or error picture).
-                    Invoke(New MethodInvoker(Sub()
-                                                 If currentpic.Image IsNot Nothing AndAlso currentpic.Image IsNot currentpic.InitialImage AndAlso currentpic.Image IsNot currentpic.ErrorImage Then currentpic.Image.Dispose()
-                                                 currentpic.Image = New Bitmap(New MemoryStream(File.ReadAllBytes(output)))
-                                             End Sub))
+                    Invoke(New MethodInvoker(Sub() ShowCurrentPicture(output)))
                     worker.ReportProgress(50, New ControlWithText(wartwork, "Yes"))
                 Else
                     worker.ReportProgress(50, New ControlWithText(wartwork, "No"))

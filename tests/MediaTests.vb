@@ -26,14 +26,14 @@ Public Class MediaTests
 
     <Test>
     Public Sub ClickingAThumbnailPreviewsItAndFillsTheFieldsFromItsTags()
-        Dim thumbs = LoadFolder(form, folder, 4)
-        Raise(thumbs.Single(Function(p) p.Name.EndsWith("Beta.mp4")), "OnClick", EventArgs.Empty)
+        LoadFolder(form, folder, 4)
+        ClickThumbnail("Beta.mp4")
         Assert.IsNotNull(form.thumb_pic.Image)
         ' AtomicParsley's lines end in the text, as they did on Windows; a one-line box shows the line.
         Assert.AreEqual({"Tone Movie", "Movie Maker", "Movie Album", "Drama", "1999", "A short tone."},
                         {form.M_Name.Text, form.M_Artist.Text, form.M_Album.Text, form.M_Genre.Text, form.M_Year.Text, form.M_Description.Text}.Select(Function(t) t.TrimEnd()))
 
-        Raise(thumbs.Single(Function(p) p.Name.EndsWith("alpha.mp3")), "OnClick", EventArgs.Empty)
+        ClickThumbnail("alpha.mp3")
         Assert.AreEqual({"Tone Song", "Test Artist", "Test Artist", "Test Album", "Rock", "2001", "03 of 12"},
                         {form.M_Name.Text, form.M_Artist.Text, form.M_Album_Artist.Text, form.M_Album.Text, form.M_Genre.Text, form.M_Year.Text, form.M_Track1.Text})
         Dim reference As PictureBox = form.foundmov.Controls.OfType(Of PictureBox)().Single()
@@ -62,7 +62,7 @@ Public Class MediaTests
 
     ''' <summary>Selects a file's thumbnail and drops the cover on the preview.</summary>
     Private Function DropCover(ByVal name As String) As CheckBox
-        Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith(name)), "OnClick", EventArgs.Empty)
+        ClickThumbnail(name)
         Drop(form.thumb_pic, Media("cover.jpg"))
         Pump(Function() form.thumb_pic.Image.Size = New Size(60, 80), 5)
         Return form.thumb_pic.Controls.OfType(Of CheckBox)().SingleOrDefault()
@@ -112,7 +112,7 @@ Public Class MediaTests
     <Test>
     Public Sub MarkQueuesAndLocksTheFieldsAndEditUnlocksThem()
         LoadFolder(form, folder, 4)
-        Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith("alpha.mp3")), "OnClick", EventArgs.Empty)
+        ClickThumbnail("alpha.mp3")
         form.M_Name.Text = "New Name"
         form.BTN_MARK1.PerformClick()
         Dim alpha As String = Path.Combine(folder, "alpha.mp3")
@@ -128,7 +128,7 @@ Public Class MediaTests
         Assert.IsTrue(form.GBINFO.Enabled)
 
         ' Mark under the video fields marks as Save to File does.
-        Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith("Beta.mp4")), "OnClick", EventArgs.Empty)
+        ClickThumbnail("Beta.mp4")
         Raise(form.BTN_MARK2, "OnClick", EventArgs.Empty)
         StringAssert.StartsWith("MARK|" & Path.Combine(folder, "Beta.mp4") & "|Tone Movie", CStr(holdmeta(1)))
     End Sub
@@ -136,25 +136,23 @@ Public Class MediaTests
     <Test>
     Public Sub PopulatedataReadsAStoredRecordWithOrWithoutItsMarkPrefix()
         LoadFolder(form, folder, 4)
-        Dim alpha As PictureBox = Thumbnails(form).Single(Function(p) p.Name.EndsWith("alpha.mp3"))
-        Dim beta As PictureBox = Thumbnails(form).Single(Function(p) p.Name.EndsWith("Beta.mp4"))
-        Raise(alpha, "OnClick", EventArgs.Empty)
+        ClickThumbnail("alpha.mp3")
         form.M_Name.Text = "Stored Song"
         form.BTN_MARK1.PerformClick()
-        Raise(alpha, "OnClick", EventArgs.Empty)
+        ClickThumbnail("alpha.mp3")
         Assert.IsTrue(form.markedon1.Visible)
         Assert.AreEqual("Stored Song", form.M_Name.Text)
         Raise(form.markedon1, "OnClick", EventArgs.Empty)
-        Raise(alpha, "OnClick", EventArgs.Empty)
+        ClickThumbnail("alpha.mp3")
         Assert.IsTrue(form.markedon1.Visible)
         Assert.AreEqual("Stored Song", form.M_Name.Text)
 
         ' A video's stored record shows in place of its tags too.
-        Raise(beta, "OnClick", EventArgs.Empty)
+        ClickThumbnail("Beta.mp4")
         form.M_Name.Text = "Stored Movie"
         form.BTN_MARK1.PerformClick()
-        Raise(alpha, "OnClick", EventArgs.Empty)
-        Raise(beta, "OnClick", EventArgs.Empty)
+        ClickThumbnail("alpha.mp3")
+        ClickThumbnail("Beta.mp4")
         Assert.IsTrue(form.markedon1.Visible)
         Assert.AreEqual("Stored Movie", form.M_Name.Text)
     End Sub
@@ -202,7 +200,7 @@ Public Class MediaTests
     Public Sub SaveTellsOfWhatFailsAndLosesNoFile()
         LoadFolder(form, folder, 4)
         ' A full date can't be an mp3's year; the other fields are written all the same.
-        Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith("alpha.mp3")), "OnClick", EventArgs.Empty)
+        ClickThumbnail("alpha.mp3")
         form.M_Name.Text = "Dated Song"
         form.M_Year.Text = "2008-07-27"
         form.BTN_MARK1.PerformClick()
@@ -255,7 +253,7 @@ Public Class MediaTests
     <Test>
     Public Sub BulkSaveRefusesWithoutAnImageAndWritesNothingWhenNotConfirmed()
         Bulk()
-        Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith("alpha.mp3")), "OnClick", EventArgs.Empty)
+        ClickThumbnail("alpha.mp3")
         form.BTN_MARK1.PerformClick()
         form.M_Name.Text = "Bulk Title"
         Answer("Yes")
@@ -292,7 +290,7 @@ Public Class MediaTests
         Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\OWL2", True)
             key.SetValue("DayCount", 25)
         End Using
-        Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith("Beta.mp4")), "OnClick", EventArgs.Empty)
+        ClickThumbnail("Beta.mp4")
         form.M_Name.Text = "Saved Movie"
         form.BTN_MARK1.PerformClick()
         Save(form)
@@ -301,7 +299,7 @@ Public Class MediaTests
         Assert.IsTrue(Pump(Function() Thumbnails(form).Count = 4))
 
 
-        Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith("Beta.mp4")), "OnClick", EventArgs.Empty)
+        ClickThumbnail("Beta.mp4")
         form.BTN_MARK1.PerformClick()
         form.ToolStripMenuItem2.PerformClick()
         CollectionAssert.Contains(Seen, "FREE DEMO save limit reached|FREE DEMO save limit reached.  Please register to remove this limitation.")

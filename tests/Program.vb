@@ -172,4 +172,9 @@ Public MustInherit Class MediaFolderTests
         folder = MediaFolder()
     End Sub
 
+    ''' <summary>Clicks the thumbnail of the file whose name ends so.</summary>
+    Protected Sub ClickThumbnail(ByVal name As String)
+        Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith(name)), "OnClick", EventArgs.Empty)
+    End Sub
+
 End Class

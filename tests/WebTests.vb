@@ -13,7 +13,7 @@ Public Class WebTests
     <Test>
     Public Sub MovieSearchListsTheMatchesAndAClickFillsAndQueuesTheFieldsAndADoubleClickGetsTheTrailer()
         LoadFolder(form, folder, 4)
-        Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith("Beta.mp4")), "OnClick", EventArgs.Empty)
+        ClickThumbnail("Beta.mp4")
         form.M_Name.Text = "Blue"
         form.namelookup.PerformClick()
         Assert.IsTrue(Pump(Function() Found().Count = 2))
@@ -36,7 +36,7 @@ Public Class WebTests
     <Test>
     Public Sub ClickingTheAudioReferenceIdentifiesTheTrackAndOffersItsCover()
         LoadFolder(form, folder, 4)
-        Raise(Thumbnails(form).Single(Function(p) p.Name.EndsWith("alpha.mp3")), "OnClick", EventArgs.Empty)
+        ClickThumbnail("alpha.mp3")
         Raise(Found().Single(), "OnClick", EventArgs.Empty)
         ' The user's next action repaints the preview, which the audio file's bytes must leave as it was.
         form.thumb_pic.Refresh()
