@@ -168,13 +168,13 @@ Partial Public Class Form1
     ''' Handles RunWorkerCompleted, so the form is reset after the queue ends, whether it finished,
     ''' hit the limit or was aborted.
     ''' </summary>
-    Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
+    Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
         cleanslate()
     End Sub
     ''' <summary>
     ''' Re-enables the menu item when BackgroundWorker3 has finished.
     ''' </summary>
-    Private Sub BackgroundWorker3_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker3.RunWorkerCompleted
+    Private Sub BackgroundWorker3_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker3.RunWorkerCompleted
         ToolStripMenuItem2.Enabled = True
     End Sub
     Sub cleanslate()

@@ -358,7 +358,7 @@ Partial Public Class Form1
                 If InStr(ar(q), ".exe") > 0 Then
                     Dim m2 As New MenuItem
                     m2.Text = Replace(ar(q), ".exe", "")
-                    AddHandler m2.Click, AddressOf EVENT1_Click
+                    AddHandler m2.Click, AddressOf PlayerItem_Click
                     MenuwithItems.MenuItems.Add(m2)
                 End If
             Next
@@ -370,7 +370,7 @@ Partial Public Class Form1
 
         End Try
     End Sub
-    Sub EVENT1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Sub PlayerItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Dim ContextItem As MenuItem = CType(sender, MenuItem)
 

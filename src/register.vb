@@ -115,7 +115,7 @@ Public Class register
 
     End Sub
 
-    Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles getkey.LinkClicked
+    Private Sub getkey_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles getkey.LinkClicked
         Process.Start("http://www.licensing.example")
     End Sub
 
