@@ -8,26 +8,22 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Function xmlreadmore(ByVal url) 'get the object to load
-        Dim dada As String = CType(url, String)
-
-        Dim strSource As String = dada
-        Dim wrsss As WebRequest = WebRequest.Create(strSource)
-        Dim mresp As WebResponse = wrsss.GetResponse()
-        Dim mstreamsss As Stream = mresp.GetResponseStream()
+        Dim request As WebRequest = WebRequest.Create(CType(url, String))
+        Dim response As WebResponse = request.GetResponse()
+        Dim dataStream As Stream = response.GetResponseStream()
         Dim enc As Encoding
         enc = System.Text.Encoding.GetEncoding("utf-8")
-        Dim mdrsss As New StreamReader(mstreamsss, enc)
-        Dim mtextllsss As String = mdrsss.ReadToEnd()
-        mdrsss.Close()
-        wrsss.Abort()
-        mresp.Close()
-        Dim xmlstring As String = mtextllsss
+        Dim reader As New StreamReader(dataStream, enc)
+        Dim xmlstring As String = reader.ReadToEnd()
+        reader.Close()
+        request.Abort()
+        response.Close()
 
-        Dim MovieCovers As String()
-        MovieCovers = Split(xmlstring, "image size=""extralarge"">")
+        Dim CoverStart As String()
+        CoverStart = Split(xmlstring, "image size=""extralarge"">")
         Try
             Dim CoverSplit As String()
-            CoverSplit = Split(MovieCovers(1), "</image>")
+            CoverSplit = Split(CoverStart(1), "</image>")
             If AutoAudio = True Then
                 AutoAudioImage = CoverSplit(0)
             End If
@@ -43,8 +39,6 @@ Partial Public Class Form1
                 foundmov.Controls.Clear()
                 thumb_pic.Controls.Clear()
                 Dim pictureBoxvar As New PictureBox
-                Dim wcICO As New WebClient
-                Dim bytesICO As Byte() = wcICO.DownloadData(CoverSplit(0))
                 pictureBoxvar.Image = DrawReflection(New Bitmap(New MemoryStream(New WebClient().DownloadData(CoverSplit(0)))), Color.Black)
 
                 pictureBoxvar.Name = CoverSplit(0)
@@ -65,18 +59,18 @@ Partial Public Class Form1
             End If
         End Try
 
-        Dim MovieName As String = String.Empty
+        Dim TrackAlbum As String = String.Empty
         Try
             Dim sStart As String() = Split(xmlstring, "<title>")
             Dim sEnd As String() = Split(sStart(1), "</title>")
             If AudioID = False And AutoAudio = False Then
                 M_Album.Text = sEnd(0)
             ElseIf AutoAudio = True Then
-                MovieName = sEnd(0)
+                TrackAlbum = sEnd(0)
             End If
         Catch
         End Try
-        Dim MovieTrack As String = String.Empty
+        Dim TrackPosition As String = String.Empty
         Try
             Dim sStart As String() = Split(xmlstring, "album position=")
             Dim sEnd As String() = Split(sStart(1), """")
@@ -86,33 +80,33 @@ Partial Public Class Form1
             If AudioID = False And AutoAudio = False Then
                 M_Track1.Text = sEnd(1)
             ElseIf AutoAudio = True Then
-                MovieTrack = sEnd(1)
+                TrackPosition = sEnd(1)
             End If
         Catch
         End Try
 
-        Dim MovieGenre As String = String.Empty
+        Dim TrackGenre As String = String.Empty
         Try
             Dim sStart As String() = Split(xmlstring, "<tag>")
             Dim sEnd As String() = Split(sStart(1), "</name>")
             If AudioID = False And AutoAudio = False Then
                 M_Genre.Text = Replace(sEnd(0), "<name>", "").Trim
             ElseIf AutoAudio = True Then
-                MovieGenre = Replace(sEnd(0), "<name>", "").Trim
+                TrackGenre = Replace(sEnd(0), "<name>", "").Trim
             End If
             Dim keepgenre As Integer = 0
-            If InStr(M_Genre.Text, "-") > 0 Or InStr(MovieGenre, "-") > 0 Then
+            If InStr(M_Genre.Text, "-") > 0 Or InStr(TrackGenre, "-") > 0 Then
                 keepgenre = 1
-                ' In auto-audio mode the genre found is in MovieGenre, not in the box.
+                ' In auto-audio mode the genre found is in TrackGenre, not in the box.
                 Dim dSplit() As String = Split(M_Genre.Text, "-")
                 If AutoAudio = True Then
-                    dSplit = Split(MovieGenre, "-")
+                    dSplit = Split(TrackGenre, "-")
                 End If
                 If dSplit.Length = 1 Then
                     If AudioID = False And AutoAudio = False Then
                         M_Genre.Text = Mid(M_Genre.Text, 1, 1).ToUpper() & Mid(M_Genre.Text, 2, Len(M_Genre.Text)).ToLower
                     ElseIf AutoAudio = True Then
-                        MovieGenre = Mid(MovieGenre, 1, 1).ToUpper() & Mid(MovieGenre, 2, Len(MovieGenre)).ToLower
+                        TrackGenre = Mid(TrackGenre, 1, 1).ToUpper() & Mid(TrackGenre, 2, Len(TrackGenre)).ToLower
                     End If
                 End If
 
@@ -120,23 +114,23 @@ Partial Public Class Form1
                     If AudioID = False And AutoAudio = False Then
                         M_Genre.Text = Mid(dSplit(0), 1, 1).ToUpper() & Mid(dSplit(0), 2, Len(dSplit(0))).ToLower & "-" & Mid(dSplit(1), 1, 1).ToUpper() & Mid(dSplit(1), 2, Len(dSplit(1))).ToLower
                     ElseIf AutoAudio = True Then
-                        MovieGenre = Mid(dSplit(0), 1, 1).ToUpper() & Mid(dSplit(0), 2, Len(dSplit(0))).ToLower & "-" & Mid(dSplit(1), 1, 1).ToUpper() & Mid(dSplit(1), 2, Len(dSplit(1))).ToLower
+                        TrackGenre = Mid(dSplit(0), 1, 1).ToUpper() & Mid(dSplit(0), 2, Len(dSplit(0))).ToLower & "-" & Mid(dSplit(1), 1, 1).ToUpper() & Mid(dSplit(1), 2, Len(dSplit(1))).ToLower
                     End If
 
                 End If
             End If
 
-            If InStr(M_Genre.Text, " ") > 0 Or InStr(MovieGenre, " ") > 0 Then
+            If InStr(M_Genre.Text, " ") > 0 Or InStr(TrackGenre, " ") > 0 Then
                 keepgenre = 1
                 Dim dSplit() As String = Split(M_Genre.Text, " ")
                 If AutoAudio = True Then
-                    dSplit = Split(MovieGenre, " ")
+                    dSplit = Split(TrackGenre, " ")
                 End If
                 If dSplit.Length = 1 Then
                     If AudioID = False And AutoAudio = False Then
                         M_Genre.Text = Mid(M_Genre.Text, 1, 1).ToUpper() & Mid(M_Genre.Text, 2, Len(M_Genre.Text)).ToLower
                     ElseIf AutoAudio = True Then
-                        MovieGenre = Mid(MovieGenre, 1, 1).ToUpper() & Mid(MovieGenre, 2, Len(MovieGenre)).ToLower
+                        TrackGenre = Mid(TrackGenre, 1, 1).ToUpper() & Mid(TrackGenre, 2, Len(TrackGenre)).ToLower
                     End If
 
                 End If
@@ -145,7 +139,7 @@ Partial Public Class Form1
                     If AudioID = False And AutoAudio = False Then
                         M_Genre.Text = Mid(dSplit(0), 1, 1).ToUpper() & Mid(dSplit(0), 2, Len(dSplit(0))).ToLower & " " & Mid(dSplit(1), 1, 1).ToUpper() & Mid(dSplit(1), 2, Len(dSplit(1))).ToLower
                     ElseIf AutoAudio = True Then
-                        MovieGenre = Mid(dSplit(0), 1, 1).ToUpper() & Mid(dSplit(0), 2, Len(dSplit(0))).ToLower & " " & Mid(dSplit(1), 1, 1).ToUpper() & Mid(dSplit(1), 2, Len(dSplit(1))).ToLower
+                        TrackGenre = Mid(dSplit(0), 1, 1).ToUpper() & Mid(dSplit(0), 2, Len(dSplit(0))).ToLower & " " & Mid(dSplit(1), 1, 1).ToUpper() & Mid(dSplit(1), 2, Len(dSplit(1))).ToLower
                     End If
 
                 End If
@@ -156,7 +150,7 @@ Partial Public Class Form1
                 If AudioID = False And AutoAudio = False Then
                     M_Genre.Text = Mid(M_Genre.Text, 1, 1).ToUpper() & Mid(M_Genre.Text, 2, Len(M_Genre.Text)).ToLower
                 ElseIf AutoAudio = True Then
-                    MovieGenre = Mid(MovieGenre, 1, 1).ToUpper() & Mid(MovieGenre, 2, Len(MovieGenre)).ToLower
+                    TrackGenre = Mid(TrackGenre, 1, 1).ToUpper() & Mid(TrackGenre, 2, Len(TrackGenre)).ToLower
                 End If
             End If
             If AudioID = False And AutoAudio = False Then
@@ -164,36 +158,36 @@ Partial Public Class Form1
                     M_Genre.Text = "Other"
                 End If
             Else
-                If MovieGenre = "" Then
-                    MovieGenre = "Other"
+                If TrackGenre = "" Then
+                    TrackGenre = "Other"
                 End If
             End If
         Catch
             If AudioID = False And AutoAudio = False Then
                 M_Genre.Text = "Other"
             ElseIf AutoAudio = True Then
-                MovieGenre = "Other"
+                TrackGenre = "Other"
             End If
         End Try
 
-        Dim MovieYear As String = String.Empty
+        Dim TrackYear As String = String.Empty
         Try
             Dim sStart As String() = Split(xmlstring, "<published>")
             Dim sEnd As String() = Split(sStart(1), "</published>")
 
             Try
-                Dim sStart2 As String() = Split(sEnd(0).Trim, " ")
+                Dim DateParts As String() = Split(sEnd(0).Trim, " ")
                 If AudioID = False And AutoAudio = False Then
-                    If sStart2.Length = 1 Then
-                        M_Year.Text = sStart2(0)
+                    If DateParts.Length = 1 Then
+                        M_Year.Text = DateParts(0)
                     Else
-                        M_Year.Text = sStart2(3)
+                        M_Year.Text = DateParts(3)
                     End If
                 ElseIf AutoAudio = True Then
-                    If sStart2.Length = 1 Then
-                        MovieYear = sStart2(0)
+                    If DateParts.Length = 1 Then
+                        TrackYear = DateParts(0)
                     Else
-                        MovieYear = sStart2(3)
+                        TrackYear = DateParts(3)
                     End If
                 End If
             Catch
@@ -201,7 +195,7 @@ Partial Public Class Form1
         Catch
         End Try
 
-        Dim MovieComments As String = String.Empty
+        Dim TrackComments As String = String.Empty
         Try
             Dim DocStart As String() = Split(xmlstring, "<![CDATA[")
             Dim DocEnd As String() = Split(DocStart(1), "]]")
@@ -210,20 +204,20 @@ Partial Public Class Form1
             If AudioID = False And AutoAudio = False Then
                 M_Comments.Text = System.Text.RegularExpressions.Regex.Replace(GoodStringDecode, "<[^>]*>", "")
             ElseIf AutoAudio = True Then
-                MovieComments = System.Text.RegularExpressions.Regex.Replace(GoodStringDecode, "<[^>]*>", "")
+                TrackComments = System.Text.RegularExpressions.Regex.Replace(GoodStringDecode, "<[^>]*>", "")
             End If
         Catch
             If AudioID = False And AutoAudio = False Then
                 M_Comments.Text = ""
             ElseIf AutoAudio = True Then
-                MovieComments = ""
+                TrackComments = ""
             End If
         End Try
 
 
 
         If AutoAudio = True Then
-            holdmeta.Add("MARK|" & selectname.ToString & "|" & AA_Name & "||" & MovieYear & "|" & AA_AlbumArtist & "|" & MovieTrack & "|" & MovieName & "|||||" & MovieComments & "|" & MovieGenre & "|||||")
+            holdmeta.Add("MARK|" & selectname.ToString & "|" & AA_Name & "||" & TrackYear & "|" & AA_AlbumArtist & "|" & TrackPosition & "|" & TrackAlbum & "|||||" & TrackComments & "|" & TrackGenre & "|||||")
         End If
         Return Nothing
     End Function
@@ -343,23 +337,23 @@ Partial Public Class Form1
         End Try
     End Sub
     Sub GetPlayers(ByVal playerext)
-        Dim ar As New ArrayList
+        Dim players As New ArrayList
         Dim myKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Explorer\\FileExts\\" & playerext & "\\OpenWithList", False)
 
         Dim MenuwithItems As New ContextMenu
         Me.ContextMenu = MenuwithItems
         Try
             For q = 0 To myKey.ValueCount - 1
-                ar.Add(myKey.GetValue(myKey.GetValueNames(q)))
+                players.Add(myKey.GetValue(myKey.GetValueNames(q)))
             Next
 
-            ar.Sort()
-            For q = 0 To ar.Count - 1
-                If InStr(ar(q), ".exe") > 0 Then
-                    Dim m2 As New MenuItem
-                    m2.Text = Replace(ar(q), ".exe", "")
-                    AddHandler m2.Click, AddressOf PlayerItem_Click
-                    MenuwithItems.MenuItems.Add(m2)
+            players.Sort()
+            For q = 0 To players.Count - 1
+                If InStr(players(q), ".exe") > 0 Then
+                    Dim playeritem As New MenuItem
+                    playeritem.Text = Replace(players(q), ".exe", "")
+                    AddHandler playeritem.Click, AddressOf PlayerItem_Click
+                    MenuwithItems.MenuItems.Add(playeritem)
                 End If
             Next
             Me.foundmov.ContextMenu = MenuwithItems
@@ -396,31 +390,29 @@ Partial Public Class Form1
 
     End Function
     Function DrawReflection(ByVal img As Image, ByVal Rcolor As Color)
-        Dim Bot As New Bitmap(img.Width, img.Height * 1.5, Imaging.PixelFormat.Format32bppPArgb)
+        Dim Combined As New Bitmap(img.Width, img.Height * 1.5, Imaging.PixelFormat.Format32bppPArgb)
         Dim Brush As Brush = New LinearGradientBrush(New Rectangle(0, 0, img.Width + 10, Me.Height), Color.Transparent, Rcolor, LinearGradientMode.Vertical)
-        Dim GFX As Graphics = Graphics.FromImage(Bot)
-        Dim imge2 As Bitmap = img
-        GFX.DrawImage(imge2, 0, 0, img.Width, img.Height)
+        Dim GFX As Graphics = Graphics.FromImage(Combined)
+        GFX.DrawImage(img, 0, 0, img.Width, img.Height)
 
         Dim Bitm As New Bitmap(img, img.Size)
 
 
         Bitm.RotateFlip(RotateFlipType.Rotate180FlipX)
         Dim ReflectImg As New Bitmap(Bitm.Width, Bitm.Height, Imaging.PixelFormat.Format32bppArgb)
-        Dim LP As Integer
         Dim alpha As Integer
-        Dim aC As Color
-        Dim aaaa As Integer
+        Dim pixel As Color
+        Dim pixelalpha As Integer
 
         For i As Integer = 0 To Bitm.Height / 2
             alpha = ((255 / Bitm.Height * (Bitm.Height - i)) - 150)
             If alpha < 0 Then alpha = 0
             If alpha > 255 Then alpha = 255
-            For aaa As Integer = 0 To Bitm.Width - 1
-                aC = Bitm.GetPixel(aaa, i)
-                If aC.A <> 0 Then
-                    aaaa = ((alpha / 255) * aC.A)
-                    ReflectImg.SetPixel(aaa, i, Color.FromArgb(aaaa, aC.R, aC.G, aC.B))
+            For x As Integer = 0 To Bitm.Width - 1
+                pixel = Bitm.GetPixel(x, i)
+                If pixel.A <> 0 Then
+                    pixelalpha = ((alpha / 255) * pixel.A)
+                    ReflectImg.SetPixel(x, i, Color.FromArgb(pixelalpha, pixel.R, pixel.G, pixel.B))
                 End If
             Next
         Next
@@ -429,7 +421,7 @@ Partial Public Class Form1
         Brush.Dispose()
         Bitm.Dispose()
         ReflectImg.Dispose()
-        Return Bot
+        Return Combined
     End Function
 
 End Class
