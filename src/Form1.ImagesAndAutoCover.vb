@@ -75,31 +75,31 @@ Partial Public Class Form1
     End Function
 
     Function formatsize(ByVal size As Double)
-        Dim VB6errlog As String = size
-        Dim VB6finalstr As String = ""
-        Select Case VB6errlog.Length
+        Dim sizetext As String = size
+        Dim formatted As String = ""
+        Select Case sizetext.Length
             Case 1 To 3
-                VB6finalstr = size & " B"
+                formatted = size & " B"
             Case 4
-                VB6finalstr = Microsoft.VisualBasic.Left(size, 1) & " KB"
+                formatted = Microsoft.VisualBasic.Left(size, 1) & " KB"
             Case 5
-                VB6finalstr = Microsoft.VisualBasic.Left(size, 2) & " KB"
+                formatted = Microsoft.VisualBasic.Left(size, 2) & " KB"
             Case 6
-                VB6finalstr = Microsoft.VisualBasic.Left(size, 3) & " KB"
+                formatted = Microsoft.VisualBasic.Left(size, 3) & " KB"
             Case 7
-                VB6finalstr = Microsoft.VisualBasic.Left(size, 1) & " MB"
+                formatted = Microsoft.VisualBasic.Left(size, 1) & " MB"
             Case 8
-                VB6finalstr = Microsoft.VisualBasic.Left(size, 2) & " MB"
+                formatted = Microsoft.VisualBasic.Left(size, 2) & " MB"
             Case 9
-                VB6finalstr = Microsoft.VisualBasic.Left(size, 3) & " MB"
+                formatted = Microsoft.VisualBasic.Left(size, 3) & " MB"
             Case 10
-                VB6finalstr = Microsoft.VisualBasic.Left(size, 1) & " GB"
+                formatted = Microsoft.VisualBasic.Left(size, 1) & " GB"
             Case 11
-                VB6finalstr = Microsoft.VisualBasic.Left(size, 2) & " GB"
+                formatted = Microsoft.VisualBasic.Left(size, 2) & " GB"
             Case 12
-                VB6finalstr = Microsoft.VisualBasic.Left(size, 3) & " GB"
+                formatted = Microsoft.VisualBasic.Left(size, 3) & " GB"
         End Select
-        Return VB6finalstr
+        Return formatted
     End Function
 
     ''' <summary>
@@ -124,11 +124,11 @@ Partial Public Class Form1
     End Function
 
     Public Structure ControlWithText
-        Public ControlName As System.Windows.Forms.Control
+        Public Target As System.Windows.Forms.Control
         Public Text As String
 
         Public Sub New(ByVal ctrl As System.Windows.Forms.Control, ByVal text As String)
-            ControlName = ctrl
+            Target = ctrl
             Me.Text = text
         End Sub
     End Structure
@@ -136,15 +136,15 @@ Partial Public Class Form1
     Private Delegate Sub UpdateProgressBarVAL(ByVal newnum As Integer)
     Private Delegate Sub UpdateProgressBarMAX(ByVal newnum As Integer)
     Public Structure ControlWithValue
-        Public ControlName As System.Windows.Forms.ProgressBar
+        Public Target As System.Windows.Forms.ProgressBar
         Public intval As UInt64
 
         ''' <summary>
         ''' ctrl must be a ProgressBar. Any other control fails the narrowing assignment to
-        ''' ControlName.
+        ''' Target.
         ''' </summary>
         Public Sub New(ByVal ctrl As System.Windows.Forms.Control, ByVal intval As UInt64)
-            ControlName = ctrl
+            Target = ctrl
             Me.intval = intval
         End Sub
     End Structure
@@ -158,11 +158,11 @@ Partial Public Class Form1
     Private Delegate Sub UpdateItemsDelegate(ByVal item1 As ListViewItem)
 
     Public Structure ControlWithDisplay
-        Public visible As System.Windows.Forms.Control
+        Public Target As System.Windows.Forms.Control
         Public onoff As Boolean
 
         Public Sub New(ByVal display As System.Windows.Forms.Control, ByVal onoff As Boolean)
-            visible = display
+            Target = display
             Me.onoff = onoff
         End Sub
     End Structure
@@ -171,8 +171,8 @@ Partial Public Class Form1
         Public runtimer As System.Windows.Forms.Timer
         Public enabled As Boolean
 
-        Public Sub New(ByVal display As System.Windows.Forms.Timer, ByVal onoff As Boolean)
-            runtimer = display
+        Public Sub New(ByVal timer As System.Windows.Forms.Timer, ByVal onoff As Boolean)
+            runtimer = timer
             Me.enabled = onoff
         End Sub
     End Structure
@@ -211,9 +211,9 @@ Partial Public Class Form1
             ' Only controls whose Text contains no hyphen are processed.
             If InStr(FL.Controls.Item(count).Text, "-") = 0 Then
 
-                Dim fileopen As Control = FL.Controls.Item(count)
+                Dim thumbnail As Control = FL.Controls.Item(count)
                 ' The control's Name holds the file path.
-                selectname = fileopen.Name
+                selectname = thumbnail.Name
 
 
                 ' The extension decides, in any case: ".MP3" is audio too.
@@ -271,12 +271,10 @@ Partial Public Class Form1
                         ' after the "Titles" heading, then the poster link, then that page's image
                         ' src. A missing marker makes an index (1) lookup throw, and the empty Catch
                         ' skips the file without queuing it.
-                        Dim stuff As String = "</a>Titles</h3>"
-                        Dim lol As String() = Split(Text, stuff, , CompareMethod.Binary)
-                        Dim lols As String() = Split(lol(1), "a href=", , CompareMethod.Binary)
-                        Dim lolses As String() = Split(lols(1), "><img", , CompareMethod.Binary)
-                        Dim WebPageAddress2 As String = "http://www.imdb.com" & Trim(Replace(lolses(0), """", "", 1, -1, CompareMethod.Binary))
-                        Dim WebPageAddress1 As String = WebPageAddress2
+                        Dim TitlesSplit As String() = Split(Text, "</a>Titles</h3>", , CompareMethod.Binary)
+                        Dim TitleHrefSplit As String() = Split(TitlesSplit(1), "a href=", , CompareMethod.Binary)
+                        Dim TitleLinkSplit As String() = Split(TitleHrefSplit(1), "><img", , CompareMethod.Binary)
+                        Dim WebPageAddress1 As String = "http://www.imdb.com" & Trim(Replace(TitleLinkSplit(0), """", "", 1, -1, CompareMethod.Binary))
                         'here, the request is created
                         Dim Req1 As WebRequest = WebRequest.Create(WebPageAddress1)
 
@@ -295,11 +293,10 @@ Partial Public Class Form1
                         Req1.Abort()
                         Resp1.Close()
 
-                        Dim stuff4 As String = "div class=""poster"""
-                        Dim lol4 As String() = Split(Text1, stuff4, , CompareMethod.Binary)
-                        Dim lols4 As String() = Split(lol4(1), "a href=", , CompareMethod.Binary)
-                        Dim lolses4 As String() = Split(lols4(1), "> <img alt", , CompareMethod.Binary)
-                        Dim WebPageAddress4 As String = "http://www.imdb.com" & Trim(Replace(lolses4(0), """", "", 1, -1, CompareMethod.Binary))
+                        Dim PosterSplit As String() = Split(Text1, "div class=""poster""", , CompareMethod.Binary)
+                        Dim PosterHrefSplit As String() = Split(PosterSplit(1), "a href=", , CompareMethod.Binary)
+                        Dim PosterLinkSplit As String() = Split(PosterHrefSplit(1), "> <img alt", , CompareMethod.Binary)
+                        Dim WebPageAddress4 As String = "http://www.imdb.com" & Trim(Replace(PosterLinkSplit(0), """", "", 1, -1, CompareMethod.Binary))
                         'here, the request is created
                         Dim Req4 As WebRequest = WebRequest.Create(WebPageAddress4)
 
@@ -318,13 +315,12 @@ Partial Public Class Form1
                         Req4.Abort()
                         Resp4.Close()
 
-                        Dim stuff2 As String = "class=""cursor-default"""
-                        Dim lol2 As String() = Split(Text4, stuff2, , CompareMethod.Binary)
-                        Dim lols2 As String() = Split(lol2(1), "src=", , CompareMethod.Binary)
+                        Dim ImageSplit As String() = Split(Text4, "class=""cursor-default""", , CompareMethod.Binary)
+                        Dim ImageSrcSplit As String() = Split(ImageSplit(1), "src=", , CompareMethod.Binary)
                         ' Only a src containing "http:" is queued.
-                        If lols2(1).Contains("http:") Then
-                            Dim lolses2 As String() = Split(lols2(1), "/>", , CompareMethod.Binary)
-                            holdart.Add(Trim(Replace(lolses2(0), """", "", 1, -1, CompareMethod.Binary)) & "|" & selectname)
+                        If ImageSrcSplit(1).Contains("http:") Then
+                            Dim ImageSrcEnd As String() = Split(ImageSrcSplit(1), "/>", , CompareMethod.Binary)
+                            holdart.Add(Trim(Replace(ImageSrcEnd(0), """", "", 1, -1, CompareMethod.Binary)) & "|" & selectname)
                             If covermetadata = True Then
                                 LookupName = Me.Name
                                 GetAppleJSON()

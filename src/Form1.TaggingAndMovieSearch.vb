@@ -148,20 +148,20 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub BackgroundWorker1_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles BackgroundWorker1.ProgressChanged
         If TypeOf e.UserState Is ControlWithText Then
-            Dim ok As ControlWithText = CType(e.UserState, ControlWithText)
-            ok.ControlName.Text = ok.Text
+            Dim textupdate As ControlWithText = CType(e.UserState, ControlWithText)
+            textupdate.Target.Text = textupdate.Text
         End If
         If TypeOf e.UserState Is ControlWithDisplay Then
-            Dim ok2 As ControlWithDisplay = CType(e.UserState, ControlWithDisplay)
-            ok2.visible.Visible = ok2.onoff
+            Dim displayupdate As ControlWithDisplay = CType(e.UserState, ControlWithDisplay)
+            displayupdate.Target.Visible = displayupdate.onoff
         End If
         If TypeOf e.UserState Is ControlWithTimer Then
-            Dim ok3 As ControlWithTimer = CType(e.UserState, ControlWithTimer)
-            ok3.runtimer.Enabled = ok3.enabled
+            Dim timerupdate As ControlWithTimer = CType(e.UserState, ControlWithTimer)
+            timerupdate.runtimer.Enabled = timerupdate.enabled
         End If
         If TypeOf e.UserState Is ControlWithValue Then
-            Dim ok4 As ControlWithValue = CType(e.UserState, ControlWithValue)
-            ok4.ControlName.Maximum = ok4.intval
+            Dim valueupdate As ControlWithValue = CType(e.UserState, ControlWithValue)
+            valueupdate.Target.Maximum = valueupdate.intval
         End If
     End Sub
     ''' <summary>
