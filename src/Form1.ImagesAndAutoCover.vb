@@ -153,7 +153,7 @@ Partial Public Class Form1
     Private Delegate Sub UpdatePictureBoxInternet(ByVal image As PictureBox)
     Private Delegate Sub UpdatePictureBoxMetaData(ByVal image As PictureBox)
     Private Delegate Sub UpdateLabelDelegate(ByVal labelv As Label)
-    Private Delegate Sub UpdateLabelDelegate2(ByVal labelv As Label)
+    Private Delegate Sub UpdateTrailerLabelDelegate(ByVal labelv As Label)
     Private Delegate Sub UpdateDBLabel1(ByVal labelv As Label)
     Private Delegate Sub UpdateItemsDelegate(ByVal item1 As ListViewItem)
 

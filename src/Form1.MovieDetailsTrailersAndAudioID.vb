@@ -31,12 +31,12 @@ Partial Public Class Form1
                 End If
             Next
             Dim Rating As String = String.Empty
-            Dim M_Album As String = String.Empty
-            Dim M_Artist As String = String.Empty
-            Dim M_Year As String = String.Empty
-            Dim M_Genre As String = String.Empty
-            Dim M_Rating As String = String.Empty
-            Dim M_Comments As String = String.Empty
+            Dim metaTitle As String = String.Empty
+            Dim metaArtist As String = String.Empty
+            Dim metaYear As String = String.Empty
+            Dim metaGenre As String = String.Empty
+            Dim metaRating As String = String.Empty
+            Dim metaComments As String = String.Empty
             Try
 
                 For p As Integer = 0 To contents.Length - 1
@@ -46,9 +46,9 @@ Partial Public Class Form1
                     If s.Contains("trackName") Then
 
                         If covermetadata = True Then
-                            M_Album = s.Substring(CInt(14), CInt(s.Length - 15))
+                            metaTitle = s.Substring(14, s.Length - 15)
                         Else
-                            Me.M_Name.Text = s.Substring(CInt(14), CInt(s.Length - 15))
+                            Me.M_Name.Text = s.Substring(14, s.Length - 15)
                             reviews.Enabled = True
 
 
@@ -58,9 +58,9 @@ Partial Public Class Form1
                         s = Replace(s, ChrW(34), "")
                         s = Replace(s, "artistName:", "")
                         If covermetadata = True Then
-                            M_Artist = s.ToString
+                            metaArtist = s
                         Else
-                            Me.M_Artist.Text = s.ToString
+                            Me.M_Artist.Text = s
 
                         End If
                     End If
@@ -70,9 +70,9 @@ Partial Public Class Form1
                         Dim tokens As String()
                         tokens = Split(s, "-")
                         If covermetadata = True Then
-                            M_Year = tokens(0).ToString
+                            metaYear = tokens(0)
                         Else
-                            Me.M_Year.Text = tokens(0).ToString
+                            Me.M_Year.Text = tokens(0)
                         End If
                     End If
 
@@ -82,9 +82,9 @@ Partial Public Class Form1
                         s = Replace(s, ChrW(34), "")
                         s = Replace(s, "primaryGenreName:", "")
                         If covermetadata = True Then
-                            M_Genre = s.ToString
+                            metaGenre = s
                         Else
-                            Me.M_Genre.Text = s.ToString
+                            Me.M_Genre.Text = s
 
                         End If
                     End If
@@ -94,9 +94,9 @@ Partial Public Class Form1
                         s = Replace(s, ChrW(34), "")
                         s = Replace(s, "contentAdvisoryRating:", "")
                         If covermetadata = True Then
-                            M_Rating = Trim(s.ToString)
+                            metaRating = Trim(s)
                         Else
-                            Rating = Trim(s.ToString)
+                            Rating = Trim(s)
 
                         End If
                     End If
@@ -111,56 +111,54 @@ Partial Public Class Form1
                         If s.Contains("previewUrl") Then
                             s = Replace(s, ChrW(34), "")
                             s = Replace(s, "previewUrl:", "")
-                            previewlinkmedia = s.ToString
+                            previewlinkmedia = s
                             Clipboard.Clear()
-                            Clipboard.SetText(s.ToString)
+                            Clipboard.SetText(s)
                         End If
                     End If
                     If s.Contains("longDescription") Then
-                        Dim StrXMl As String = String.Empty
+                        Dim description As String = String.Empty
                         For k = (p) To contents.Length - 1
-                            StrXMl = StrXMl + contents(k)
+                            description = description + contents(k)
                         Next
-                        StrXMl = Replace(StrXMl, ChrW(34), "")
-                        StrXMl = Replace(StrXMl, "longDescription:", "")
-                        StrXMl = Replace(StrXMl, "\", " \")
+                        description = Replace(description, ChrW(34), "")
+                        description = Replace(description, "longDescription:", "")
+                        description = Replace(description, "\", " \")
                         Dim tokens As String()
-                        tokens = Split(StrXMl, " ")
-                        Dim StrXMl2 As String = String.Empty
+                        tokens = Split(description, " ")
+                        Dim unescaped As String = String.Empty
                         For b = 0 To tokens.Count - 1
                             If tokens(b).Contains("\") = False Then
-                                StrXMl2 += " " + tokens(b)
+                                unescaped += " " + tokens(b)
                             End If
                         Next
 
 
-                        Dim StrXMl1 As String = String.Empty
+                        Dim printable As String = String.Empty
                         Dim Index As Integer
-                        Index = InStr(StrXMl2, "radioStationUrl")
-                        If Index = 0 Then Index = Len(StrXMl2)
+                        Index = InStr(unescaped, "radioStationUrl")
+                        If Index = 0 Then Index = Len(unescaped)
                         For i = 1 To Index
 
-                            If Asc(Mid(StrXMl2, i, 1)) >= 32 And Asc(Mid(StrXMl2, i, 1)) <= 127 Then
+                            If Asc(Mid(unescaped, i, 1)) >= 32 And Asc(Mid(unescaped, i, 1)) <= 127 Then
 
-                                StrXMl1 = StrXMl1 + Mid(StrXMl2, i, 1)
+                                printable = printable + Mid(unescaped, i, 1)
                             End If
 
                         Next i
 
                         If covermetadata = True Then
 
-                            Dim M_Comments1 As String = "(" + CStr(M_Rating.Trim) + ")  " + System.Text.RegularExpressions.Regex.Replace(CStr(StrXMl1), "<[^>]*>", "")
-                            M_Comments = M_Comments1
+                            metaComments = "(" + metaRating.Trim + ")  " + System.Text.RegularExpressions.Regex.Replace(printable, "<[^>]*>", "")
                         Else
-                            Dim M_Comments1 As String = "(" + CStr(Rating.Trim) + ")  " + System.Text.RegularExpressions.Regex.Replace(CStr(StrXMl1), "<[^>]*>", "")
-                            Me.M_Comments.Text = M_Comments1
+                            Me.M_Comments.Text = "(" + Rating.Trim + ")  " + System.Text.RegularExpressions.Regex.Replace(printable, "<[^>]*>", "")
 
                         End If
                     End If
 
                 Next
                 If covermetadata = True Then
-                    holdmeta.Add("MARK|" & selectname.ToString & "|" & M_Album & "|" & M_Artist & "|" & M_Year & "||||||||" & M_Comments & "|" & M_Genre & "|||||")
+                    holdmeta.Add("MARK|" & selectname & "|" & metaTitle & "|" & metaArtist & "|" & metaYear & "||||||||" & metaComments & "|" & metaGenre & "|||||")
                 Else
                     holdmeta.Add("MARK|" & selectname.ToString & "|" & Me.M_Name.Text & "|" & Me.M_Artist.Text & "|" & Me.M_Year.Text & "|" & Me.M_Album_Artist.Text & "|" & Me.M_Track1.Text & "|" & Me.M_Album.Text & "|" & Me.M_Disk1.Text & "|" & Me.M_Grouping.Text & "|" & Me.M_BPM.Text & "|" & Me.M_Composer.Text & "|" & Me.M_Comments.Text & "|" & Me.M_Genre.Text & "|" & Me.M_Show.Text & "|" & Me.M_SeasonNum.Text & "|" & Me.M_EpisodeID.Text & "|" & Me.M_EpisodeNum.Text & "|" & Me.M_Description.Text)
 
@@ -179,7 +177,7 @@ Partial Public Class Form1
         Dim checkpath As String = MovieTrailer + PreviewFileName(previewlinkmedia)
         Dim TrackName As String = M_Name.Text
         Dim nameconv As String = String.Empty
-        For i = 1 To CStr(TrackName).Length
+        For i = 1 To TrackName.Length
 
             If Asc(Mid(TrackName, i, 1)) > 64 And Asc(Mid(TrackName, i, 1)) < 123 And Asc(Mid(TrackName, i, 1)) <> 92 Then
 
@@ -195,7 +193,7 @@ Partial Public Class Form1
                 Dim LabelDownload As New Label
                 LabelDownload.Text = "Loading..."
                 LabelDownload.BackColor = Color.Transparent
-                LabelDownload.Location = New Point(CType(29, Integer), CInt(115))
+                LabelDownload.Location = New Point(29, 115)
 
                 Dim myFont = New System.Drawing.Font("Sans Serif", 12, FontStyle.Italic)
                 LabelDownload.Font = myFont
@@ -233,7 +231,7 @@ Partial Public Class Form1
 
             Dim TrackName As String = myState(0)
             Dim nameconv As String = String.Empty
-            For i = 1 To CStr(TrackName).Length
+            For i = 1 To TrackName.Length
 
                 If Asc(Mid(TrackName, i, 1)) > 64 And Asc(Mid(TrackName, i, 1)) < 123 And Asc(Mid(TrackName, i, 1)) <> 92 Then
 
@@ -245,7 +243,7 @@ Partial Public Class Form1
             Dim MediaFileName As String
             Dim MediaPath As String
             NewMediaExt = System.IO.Path.GetExtension(itunespathmedia)
-            MediaFileName = TrackName.Substring(CInt(TrackName.LastIndexOf("/") + 1), CInt(TrackName.Length - TrackName.LastIndexOf("/") - 1)) & NewMediaExt
+            MediaFileName = TrackName.Substring(TrackName.LastIndexOf("/") + 1, TrackName.Length - TrackName.LastIndexOf("/") - 1) & NewMediaExt
 
             MediaPath = System.IO.Path.GetDirectoryName(itunespathmedia)
 
@@ -265,16 +263,16 @@ Partial Public Class Form1
         Dim LabelloadedAC As New Label
         LabelloadedAC.Text = "Loaded."
         LabelloadedAC.BackColor = Color.Transparent
-        LabelloadedAC.Location = New Point(CType(29, Integer), CInt(125))
+        LabelloadedAC.Location = New Point(29, 125)
 
         Dim myFont = New System.Drawing.Font("Sans Serif", 12, FontStyle.Italic)
         LabelloadedAC.Font = myFont
         LabelloadedAC.ForeColor = Color.Green
         If foundmov.InvokeRequired = True Then
-            Dim dUpdateLabel2 As New UpdateLabelDelegate2(AddressOf Updatelabel2)
+            Dim dUpdateTrailerLabel As New UpdateTrailerLabelDelegate(AddressOf UpdateTrailerLabel)
 
 
-            foundmov.Invoke(dUpdateLabel2, New Object() {LabelloadedAC})
+            foundmov.Invoke(dUpdateTrailerLabel, New Object() {LabelloadedAC})
 
         Else
             foundmov.Controls(holdtrail).Controls.Add(LabelloadedAC)
@@ -288,7 +286,7 @@ Partial Public Class Form1
         If name = "." OrElse name = ".." Then name = String.Empty
         Return name
     End Function
-    Private Sub Updatelabel2(ByVal labelloaded As Label)
+    Private Sub UpdateTrailerLabel(ByVal labelloaded As Label)
         foundmov.Controls(holdtrail).Controls.Clear()
         foundmov.Controls(holdtrail).Controls.Add(labelloaded)
 
@@ -297,7 +295,6 @@ Partial Public Class Form1
 
         Try
 
-            Dim cmd As String = "fpcalc.exe"
             Dim proc As New Process
             With proc
                 .StartInfo.WindowStyle = ProcessWindowStyle.Hidden
@@ -305,21 +302,21 @@ Partial Public Class Form1
                 .StartInfo.UseShellExecute = False
                 .StartInfo.RedirectStandardOutput = True
 
-                .StartInfo.FileName = cmd
+                .StartInfo.FileName = "fpcalc.exe"
                 .StartInfo.Arguments = """" & filepath & """"
                 .Start()
             End With
             Dim result As String = proc.StandardOutput.ReadToEnd
             proc.WaitForExit()
             proc.Dispose()
-            Dim tokens1 As String() = Split(result, "DURATION=")
+            Dim durationSplit As String() = Split(result, "DURATION=")
 
-            Dim tokens As String() = Split(tokens1(1), "FINGERPRINT=")
-
-
+            Dim fingerprintSplit As String() = Split(durationSplit(1), "FINGERPRINT=")
 
 
-            Dim request As WebRequest = WebRequest.Create("http://api.acoustid.org/v2/lookup?client=YOUR_ACOUSTID_CLIENT_KEY&meta=recordings+compress&format=xml&duration=" & tokens(0).Trim & "&fingerprint=" & tokens(1).Trim)
+
+
+            Dim request As WebRequest = WebRequest.Create("http://api.acoustid.org/v2/lookup?client=YOUR_ACOUSTID_CLIENT_KEY&meta=recordings+compress&format=xml&duration=" & fingerprintSplit(0).Trim & "&fingerprint=" & fingerprintSplit(1).Trim)
             Dim response As WebResponse = request.GetResponse()
             Dim dataStream As Stream = response.GetResponseStream()
             Dim encode As System.Text.Encoding = System.Text.Encoding.UTF8
@@ -329,37 +326,37 @@ Partial Public Class Form1
             request.Abort()
             response.Close()
 
-            Dim tokens2 As String() = Split(responseFromServer, "<title>")
-            Dim tokens10 As String()
+            Dim titleStart As String() = Split(responseFromServer, "<title>")
+            Dim titleEnd As String()
             Try
-                tokens10 = Split(tokens2(1), "</title>")
+                titleEnd = Split(titleStart(1), "</title>")
             Catch
             End Try
-            Dim tokens3 As String() = Split(responseFromServer, "<name>")
-            Dim tokens20 As String()
+            Dim nameStart As String() = Split(responseFromServer, "<name>")
+            Dim nameEnd As String()
             Try
-                tokens20 = Split(tokens3(1), "</name>")
+                nameEnd = Split(nameStart(1), "</name>")
             Catch
             End Try
 
-            If AutoAudio = True And tokens2.Length > 1 Then
-                Dim urlaudio1 As String = "http://ws.audioscrobbler.com/2.0/?method=track.getinfo&api_key=YOUR_LASTFM_API_KEY&artist=" & HttpUtility.UrlEncode(Replace(tokens20(0), ChrW(34), "")) & "&track=" & HttpUtility.UrlEncode(Replace(tokens10(0), ChrW(34), "")) & "&autocorrect=1"
-                AA_AlbumArtist = Replace(tokens20(0), ChrW(34), "")
-                AA_Name = Replace(tokens10(0), ChrW(34), "")
+            If AutoAudio = True And titleStart.Length > 1 Then
+                Dim urlaudio1 As String = "http://ws.audioscrobbler.com/2.0/?method=track.getinfo&api_key=YOUR_LASTFM_API_KEY&artist=" & HttpUtility.UrlEncode(Replace(nameEnd(0), ChrW(34), "")) & "&track=" & HttpUtility.UrlEncode(Replace(titleEnd(0), ChrW(34), "")) & "&autocorrect=1"
+                AA_AlbumArtist = Replace(nameEnd(0), ChrW(34), "")
+                AA_Name = Replace(titleEnd(0), ChrW(34), "")
                 xmlreadmore(urlaudio1)
                 Return Nothing
             Else
-                If tokens2.Length > 1 Then
+                If titleStart.Length > 1 Then
                     If AudioID = False Then
                         foundmov.Controls.Clear()
                         clearfields()
-                        M_Album_Artist.Text = tokens20(0).ToString()
-                        M_Name.Text = tokens10(0).ToString()
+                        M_Album_Artist.Text = nameEnd(0)
+                        M_Name.Text = titleEnd(0)
                     End If
-                    Dim urlaudio As String = "http://ws.audioscrobbler.com/2.0/?method=track.getinfo&api_key=YOUR_LASTFM_API_KEY&artist=" & HttpUtility.UrlEncode(Replace(tokens20(0), ChrW(34), "")) & "&track=" & HttpUtility.UrlEncode(Replace(tokens10(0), ChrW(34), "")) & "&autocorrect=1"
+                    Dim urlaudio As String = "http://ws.audioscrobbler.com/2.0/?method=track.getinfo&api_key=YOUR_LASTFM_API_KEY&artist=" & HttpUtility.UrlEncode(Replace(nameEnd(0), ChrW(34), "")) & "&track=" & HttpUtility.UrlEncode(Replace(titleEnd(0), ChrW(34), "")) & "&autocorrect=1"
                     If AudioID = False Then
-                        Dim mes As String = tokens20(0) + " " + tokens10(0) + ".mp3"
-                        thumb_artwork(mes)
+                        Dim searchname As String = nameEnd(0) + " " + titleEnd(0) + ".mp3"
+                        thumb_artwork(searchname)
                     End If
                     xmlreadmore(urlaudio)
 

@@ -197,8 +197,6 @@ Partial Public Class Form1
         For x = FL.Controls.Count - 1 To 0 Step -1
             Try
                 addborder.Remove(x)
-                Dim vb As PictureBox
-                vb = FL.Controls.Item(x)
                 Dim r As Rectangle
                 r = CType(FL.Controls.Item(x), PictureBox).ClientRectangle
                 r.Inflate(0, 0)
@@ -231,27 +229,25 @@ Partial Public Class Form1
     End Sub
     'used to update the progress bar on main form
     Private Sub PTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PTimer.Tick
-        Dim extractar As String = String.Empty
-        Dim sarray As ArrayList
-        Dim tempfile As String = String.Empty
+        Dim tempmarker As String = String.Empty
+        Dim folderfiles As ArrayList
+        Dim basename As String = String.Empty
         Dim folder As String
         Try
-            tempfile = String.Empty
-            tempfile = progressfile
-            tempfile = System.IO.Path.GetFileName(tempfile)
+            basename = System.IO.Path.GetFileName(progressfile)
             ' Drops the extension so the tagging program's temporary file can be found by the text
             ' "<name>-temp-" in the same folder. For C:\v\a.mp4 this matches names containing
             ' "a-temp-".
-            tempfile = tempfile.ToString.Substring(0, tempfile.ToString.LastIndexOf("."))
+            basename = basename.Substring(0, basename.LastIndexOf("."))
         Catch
             PTimer.Enabled = False
         End Try
-        extractar = tempfile & "-temp-"
+        tempmarker = basename & "-temp-"
         folder = FileIO.FileSystem.GetParentPath(progressfile)
-        sarray = New ArrayList(Directory.GetFiles(folder))
-        sarray.Sort()
-        For Each element As Object In sarray
-            If InStr(element, extractar) > 0 Then
+        folderfiles = New ArrayList(Directory.GetFiles(folder))
+        folderfiles.Sort()
+        For Each element As Object In folderfiles
+            If InStr(element, tempmarker) > 0 Then
                 Dim tagInfo As FileInfo
                 tagInfo = New FileInfo(element)
                 Try
@@ -280,16 +276,13 @@ Partial Public Class Form1
         foundmov.Controls.Clear()
         BTN_MARK1.Enabled = True
 
-        Dim newname As String = String.Empty
-        newname = M_Name.Text
-        LookupName = newname
+        LookupName = M_Name.Text
 
         clearfields()
         Try
-            Dim name = "Archivist"
             ' The lookup runs on a pool thread. The title is read from LookupName, not from the
             ' state argument.
-            System.Threading.ThreadPool.QueueUserWorkItem(New Threading.WaitCallback(AddressOf GetAppleJSON), name)
+            System.Threading.ThreadPool.QueueUserWorkItem(New Threading.WaitCallback(AddressOf GetAppleJSON), "Archivist")
             System.Threading.Thread.Sleep(50)
         Catch : End Try
     End Sub
@@ -302,8 +295,6 @@ Partial Public Class Form1
         End If
     End Sub
     Sub GetAppleJSON()
-        Dim e As System.EventArgs
-        Dim sender As Object
         previewlinkmedia = ""
         contents.Clear()
         Dim theload As Label
@@ -341,13 +332,13 @@ Partial Public Class Form1
         Dim font2 As New System.Drawing.Font("Sans Serif", 8, FontStyle.Bold)
         theload.Font = font2
         theload.ForeColor = Color.Black
-        For Each ok As String In contentshold
-            Dim mycontents() As String = Split(ok, ",")
-            Dim artistname As String = String.Empty
+        For Each result As String In contentshold
+            Dim mycontents() As String = Split(result, ",")
+            Dim trackname As String = String.Empty
             Dim releasedate As String = String.Empty
             Dim genre As String = String.Empty
-            Dim durations As String = String.Empty
-            Dim coverimage As String = String.Empty
+            Dim artworkurl As String = String.Empty
+            Dim rating As String = String.Empty
 
             For Each value As String In mycontents
                 ' TI keeps the last trackId seen. The pair added below matches only if trackId
@@ -356,50 +347,46 @@ Partial Public Class Form1
                     TI = value.Substring(11, value.Length - 11)
                 End If
                 If value.Contains("trackName") Then
-                    artistname = value.Substring(14, value.Length - 15)
-                    contents.Add(artistname & "|" & TI)
+                    trackname = value.Substring(14, value.Length - 15)
+                    contents.Add(trackname & "|" & TI)
                 End If
                 If value.Contains("releaseDate") Then
                     value = Replace(value, """", "")
                     value = Replace(value, "releaseDate:", "")
                     Dim tok() As String = Split(value, "-")
-                    releasedate = tok(0).ToString
+                    releasedate = tok(0)
                 End If
                 If value.Contains("primaryGenreName") Then
                     value = Replace(value, """", "")
                     value = Replace(value, "primaryGenreName:", "")
-                    genre = value.ToString
+                    genre = value
                 End If
                 If value.Contains("contentAdvisoryRating") Then
                     value = Replace(value, """", "")
                     value = Replace(value, "contentAdvisoryRating:", "")
-                    ' coverimage carries the content rating shown in the tooltip.
-                    coverimage = Trim(value.ToString)
+                    rating = Trim(value)
                 End If
                 If value.Contains("artworkUrl100") Then
                     value = Replace(value, """", "")
                     value = Replace(value, "artworkUrl100:", "")
-                    ' durations carries the artwork address that is downloaded below.
-                    durations = Trim(value.ToString)
+                    artworkurl = Trim(value)
                 End If
             Next
             ' In metadata mode only the first piece is used. The loop exits after
             ' AutoListMetaData.
             If covermetadata = True Then
-                Call AutoListMetaData(sender, e)
+                Call AutoListMetaData(Nothing, Nothing)
             End If
             If covermetadata = False Then
                 Try
                     Dim picturetry As New PictureBox
-                    Dim c As New System.Net.WebClient
-                    Dim d() As Byte = c.DownloadData(durations)
-                    picturetry.Image = DrawReflection(New Bitmap(New System.IO.MemoryStream(New System.Net.WebClient().DownloadData(durations))), Color.Black)
+                    picturetry.Image = DrawReflection(New Bitmap(New System.IO.MemoryStream(New System.Net.WebClient().DownloadData(artworkurl))), Color.Black)
 
                     ' The box carries the trackId in Name for its click handlers.
                     picturetry.Name = TI
                     picturetry.SizeMode = PictureBoxSizeMode.Zoom
                     picturetry.Size = New Size(150, 200)
-                    thumb_tip.SetToolTip(picturetry, "Title : " & artistname & " - " & coverimage & vbLf & "Released : " & releasedate & vbLf & "Genre : " & genre & vbLf & vbLf & "-Click for MetaData Info" & vbLf & vbLf & "-Double Click for Trailer" & vbLf & vbLf & "-Right Click for Trailer Players")
+                    thumb_tip.SetToolTip(picturetry, "Title : " & trackname & " - " & rating & vbLf & "Released : " & releasedate & vbLf & "Genre : " & genre & vbLf & vbLf & "-Click for MetaData Info" & vbLf & vbLf & "-Double Click for Trailer" & vbLf & vbLf & "-Right Click for Trailer Players")
                     AddHandler picturetry.Click, AddressOf AutoListMetaData
                     AddHandler picturetry.DoubleClick, AddressOf previewlink_trailer
                     ' Controls must be added on the UI thread. This method runs on a pool thread,
