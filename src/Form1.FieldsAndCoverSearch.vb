@@ -18,8 +18,8 @@ Partial Public Class Form1
             ' shown in place of the file's tags, which are then not read.
             If InStr(holdmeta(ms), MEDIAselectname) > 0 Then
                 clearfields()
-                Dim holdarray() As String = Split(holdmeta(ms), "|")
-                media_fields(holdarray(2 + markeropt), holdarray(3 + markeropt), holdarray(4 + markeropt), holdarray(5 + markeropt), holdarray(6 + markeropt), holdarray(7 + markeropt), holdarray(8 + markeropt), holdarray(9 + markeropt), holdarray(10 + markeropt), holdarray(11 + markeropt), holdarray(12 + markeropt), holdarray(13 + markeropt), holdarray(14 + markeropt), holdarray(15 + markeropt), holdarray(16 + markeropt), holdarray(17 + markeropt), holdarray(18 + markeropt))
+                Dim stored() As String = Split(holdmeta(ms), "|")
+                media_fields(stored(2 + markeropt), stored(3 + markeropt), stored(4 + markeropt), stored(5 + markeropt), stored(6 + markeropt), stored(7 + markeropt), stored(8 + markeropt), stored(9 + markeropt), stored(10 + markeropt), stored(11 + markeropt), stored(12 + markeropt), stored(13 + markeropt), stored(14 + markeropt), stored(15 + markeropt), stored(16 + markeropt), stored(17 + markeropt), stored(18 + markeropt))
                 markedon1.Enabled = True
                 markedon1.Visible = True
                 BTN_MARK1.Visible = False
@@ -81,14 +81,13 @@ Partial Public Class Form1
             media_fields(tracktitle, artist, year, artist, track & [of], album, "", "", "", "", comments, genre, "", "", "", "", "")
         Else
             clearfields()
-            Dim temppath As String = "atomicparsley"
             Dim atomicParsley As New Process()
             With atomicParsley
                 .StartInfo.WindowStyle = ProcessWindowStyle.Hidden
                 .StartInfo.CreateNoWindow = True
                 .StartInfo.UseShellExecute = False
                 .StartInfo.RedirectStandardOutput = True
-                .StartInfo.FileName = temppath
+                .StartInfo.FileName = "atomicparsley"
                 ' The path is quoted so names with spaces reach atomicparsley as one argument; -t
                 ' asks it to print the tags.
                 .StartInfo.Arguments = """" + MEDIAselectname + """" + " -t"
@@ -263,11 +262,10 @@ Partial Public Class Form1
                     addon = " Album Cover"
                 End If
                 If name = "" Then
-                    name = selectname
-                    name = Path.GetFileName(name)
+                    name = Path.GetFileName(selectname)
                     ' A file name without a dot makes Substring throw. The Catch swallows it, so
                     ' no search starts.
-                    name = name.ToString.Substring(0, name.ToString.LastIndexOf(".")) & addon
+                    name = name.Substring(0, name.LastIndexOf(".")) & addon
                 Else
                     name = name & addon
                 End If
@@ -437,8 +435,6 @@ Partial Public Class Form1
                     If FL.Controls(t).Name = selectname Then
                         Try
                             addborder.Remove(t)
-                            Dim mypicture As PictureBox
-                            mypicture = FL.Controls(t)
                             Dim rect As Rectangle = CType(FL.Controls(t), PictureBox).ClientRectangle
                             rect.Inflate(0, 0)
                             Dim dc As Graphics = CType(FL.Controls(t), PictureBox).CreateGraphics
@@ -492,9 +488,9 @@ Partial Public Class Form1
         For t As Integer = 0 To addborder.Count - 1
             Try
                 Dim pic As PictureBox = FL.Controls.Item(addborder(t))
-                Dim rect As Rectangle = FL.Controls.Item(addborder(t)).ClientRectangle
+                Dim rect As Rectangle = pic.ClientRectangle
                 rect.Inflate(0, 0)
-                Using g As Graphics = FL.Controls.Item(addborder(t)).CreateGraphics
+                Using g As Graphics = pic.CreateGraphics
                     ControlPaint.DrawBorder(g, rect, Color.Red, ButtonBorderStyle.Solid)
                 End Using
             Catch

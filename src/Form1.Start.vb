@@ -228,13 +228,13 @@ Partial Public Class Form1
         If Not FileIO.FileSystem.DirectoryExists(MovieTrailer) Then
             FileIO.FileSystem.CreateDirectory(MovieTrailer)
         End If
-        Dim myskin As String = String.Empty
+        Dim restartflag As String = String.Empty
         Dim reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\\OWL2", False)
-        myskin = reg.GetValue("Restart")
+        restartflag = reg.GetValue("Restart")
         reg.Close()
         ' Restart is "1" only when skinclick restarted the app; it is reset at once so the message
         ' shows a single time.
-        If myskin = "1" Then
+        If restartflag = "1" Then
             Dim keyreg1 As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\OWL2", True)
             keyreg1.SetValue("Restart", "0")
             keyreg1.Close()
@@ -311,9 +311,9 @@ Partial Public Class Form1
     Public Sub GetSkin()
 
 
-        Dim seltskin As String = String.Empty
+        Dim currentskin As String = String.Empty
         Dim reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\\OWL2", False)
-        seltskin = reg.GetValue("SkinInfo")
+        currentskin = reg.GetValue("SkinInfo")
         reg.Close()
 
         Dim counter As Integer = 0
@@ -326,7 +326,7 @@ Partial Public Class Form1
             skinmenuitem.Text = FileIO.FileSystem.GetName(file)
             skinmenuitem.Name = FileIO.FileSystem.GetName(file)
             'mark skin selected
-            If seltskin = skinmenuitem.Name & ".skf" Then
+            If currentskin = skinmenuitem.Name & ".skf" Then
                 skinmenuitem.Checked = True
                 ' Disabled so the skin in use cannot be chosen again.
                 skinmenuitem.Enabled = False
@@ -373,17 +373,17 @@ Partial Public Class Form1
             'unzip only skin wanted to appstart\skin file
             '***************************************************
             Dim shellApp As Object = CreateObject("Shell.Application")
-            Dim sfolder2 As Object = shellApp.NameSpace(appstart & "\Skin")
+            Dim skinfolder As Object = shellApp.NameSpace(appstart & "\Skin")
             ' Shell.Application opens the archive as a folder only with a .zip name, so av.dll is
             ' renamed for the copy and renamed back afterwards.
             Rename(appstart & "\av.dll", appstart & "\av.zip")
 
-            Dim sflder As Object = shellApp.NameSpace(appstart & "\av.zip")
+            Dim skinarchive As Object = shellApp.NameSpace(appstart & "\av.zip")
 
 
             ' Option 4 hides the shell's progress dialog. The shell copies on a thread of its own, so
             ' the archive keeps its .zip name until the chosen skin has arrived (at most 30 s).
-            sfolder2.CopyHere(sflder.Items, 4)
+            skinfolder.CopyHere(skinarchive.Items, 4)
             For wait As Integer = 1 To 300
                 If File.Exists(appstart & "\Skin\" & loadskin & ".skf") Then Exit For
                 Thread.Sleep(100)
@@ -533,9 +533,7 @@ Partial Public Class Form1
             FL.Padding = New Padding(10, 0, 0, 0)
             Try
 
-                Dim dostuff As String
-                dostuff = "Archivist"
-                ThreadPool.QueueUserWorkItem(AddressOf Lthumb, dostuff)
+                ThreadPool.QueueUserWorkItem(AddressOf Lthumb, "Archivist")
                 ' The work item is not awaited; the UI thread only pauses 50 ms after queuing it.
                 Thread.Sleep(50)
             Catch

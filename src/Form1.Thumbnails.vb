@@ -26,7 +26,6 @@ Partial Public Class Form1
         ' swallowed so the rest still load, and an error outside the loop ends the load silently.
         Try
 
-            Dim cD As String
             Dim mediaFiles As New ArrayList
 
 
@@ -62,8 +61,7 @@ Partial Public Class Form1
             mediaFiles = New ArrayList(mediaFiles.Cast(Of String).OrderBy(Function(f) Path.GetFileName(f)).ToArray())
 
             Dim ic As Integer = 0
-            cD = String.Empty
-            Dim aD As String = String.Empty
+            Dim lastletter As String = String.Empty
 
             'Update UI about Thumbnail generation
             For Each F In mediaFiles
@@ -83,17 +81,16 @@ Partial Public Class Form1
                         lab.ForeColor = Color.Black
 
                         'Name and Sort Movies
-                        Dim label2 As String
+                        Dim letter As String
 
-                        label2 = CType(F, String)
-                        label2 = System.IO.Path.GetFileName(label2)
+                        letter = System.IO.Path.GetFileName(F)
                         ' Only the first character of the file name is kept, as the section
                         ' letter. An empty name throws and that file is skipped.
-                        label2 = label2.ToString.Substring(0, 1).ToUpper
+                        letter = letter.Substring(0, 1).ToUpper
 
 
-                        If aD <> label2 Then
-                            lab.Text = "- " & label2.ToUpper & " -"
+                        If lastletter <> letter Then
+                            lab.Text = "- " & letter & " -"
 
                             ' Lthumb can run off the UI thread, so controls are added through
                             ' Invoke when required.
@@ -107,7 +104,7 @@ Partial Public Class Form1
 
                             End If
 
-                            aD = label2
+                            lastletter = letter
 
                         End If
 
@@ -173,8 +170,8 @@ Partial Public Class Form1
 
                             'Cross thread Thumbnails back to the Form
                             If FL.InvokeRequired Then
-                                Dim myDelegate2 As New UpdatePictureBoxDelegate(AddressOf UpdatePictureBox)
-                                FL.Invoke(myDelegate2, New Object() {pic})
+                                Dim myDelegate As New UpdatePictureBoxDelegate(AddressOf UpdatePictureBox)
+                                FL.Invoke(myDelegate, New Object() {pic})
 
                             Else
 
@@ -447,20 +444,18 @@ Partial Public Class Form1
             End If
 
             'Set the Name to be used when performing a Web Lookup 
-            LookupName = selectname
             LookupName = System.IO.Path.GetFileName(selectname)
             ' Thumbnails are only built for files with a listed extension, so the name always
             ' holds a dot. LastIndexOf keeps inner dots, e.g. "Movie.Part1.mp4" gives
             ' "Movie.Part1".
-            LookupName = LookupName.ToString.Substring(0, LookupName.ToString.LastIndexOf("."))
+            LookupName = LookupName.Substring(0, LookupName.LastIndexOf("."))
 
             foundmov.Controls.Clear()
 
             Try
 
-                Dim webthread As String = "Archivist"
                 'queue work item - execute with the web lookup procedure
-                System.Threading.ThreadPool.QueueUserWorkItem(AddressOf GetAppleJSON, webthread)
+                System.Threading.ThreadPool.QueueUserWorkItem(AddressOf GetAppleJSON, "Archivist")
                 System.Threading.Thread.Sleep(50)
 
             Catch
