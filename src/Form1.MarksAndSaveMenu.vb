@@ -132,13 +132,13 @@ Partial Public Class Form1
                     ' Each panel child is expected to hold its CheckBox as its first control.
                     ' Children without controls throw, and the empty Catch skips them.
                     If TypeOf FL.Controls.Item(i).Controls.Item(0) Is System.Windows.Forms.CheckBox Then
-                        Dim agse As CheckBox = FL.Controls.Item(i).Controls.Item(0)
-                        If agse.Checked = True Then
+                        Dim thumbbox As CheckBox = FL.Controls.Item(i).Controls.Item(0)
+                        If thumbbox.Checked = True Then
                             ' The child's Name holds the file path; only the file name is listed
                             ' in the warning.
-                            Dim tt As String = FL.Controls.Item(i).Name
-                            tt = Path.GetFileName(tt)
-                            message = message & tt & ", "
+                            Dim filename As String = FL.Controls.Item(i).Name
+                            filename = Path.GetFileName(filename)
+                            message = message & filename & ", "
                         End If
                     End If
                 Catch
@@ -164,8 +164,8 @@ Partial Public Class Form1
             For i = 0 To FL.Controls.Count - 1
                 Try
                     If TypeOf FL.Controls.Item(i).Controls.Item(0) Is System.Windows.Forms.CheckBox Then
-                        Dim agse As CheckBox = FL.Controls.Item(i).Controls.Item(0)
-                        If agse.Checked = True Then
+                        Dim thumbbox As CheckBox = FL.Controls.Item(i).Controls.Item(0)
+                        If thumbbox.Checked = True Then
                             '////FOR ARTWORK OK
                             '/////FOR METADATA OK
                             If thumb_pic.ImageLocation <> "" Then

@@ -99,7 +99,7 @@ Partial Public Class Form1
                     ' Backward, so that removing a frame skips none.
                     For i = Musicinfo.ID3v23Tag.Frames.Count - 1 To 0 Step -1
                         Try
-                            If Musicinfo.ID3v23Tag.Frames.Item(i).FrameType = 6 Then Musicinfo.ID3v23Tag.Frames.RemoveAt(i)
+                            If Musicinfo.ID3v23Tag.Frames.Item(i).FrameType = FrameTypes.PictureFrame Then Musicinfo.ID3v23Tag.Frames.RemoveAt(i)
                         Catch
 
                         End Try
@@ -190,15 +190,14 @@ Partial Public Class Form1
                     ' The picture is written, so its file is let go.
                     theimage.Dispose()
 
-                    Dim newname As Guid = Guid.NewGuid
+                    Dim guidname As String = Guid.NewGuid.ToString
 
-                    Dim thing As String = newname.ToString
-                    Dim renamed As String = IO.Path.Combine(IO.Path.GetDirectoryName(hold(1)), thing.ToString + ".mp3")
+                    Dim renamed As String = IO.Path.Combine(IO.Path.GetDirectoryName(hold(1)), guidname + ".mp3")
                     Try
 
                         ' The original is renamed to a GUID name before the edited copy takes its
                         ' path. If the copy back fails, the Catch gives the original its name back.
-                        FileIO.FileSystem.RenameFile(hold(1), thing.ToString + ".mp3")
+                        FileIO.FileSystem.RenameFile(hold(1), guidname + ".mp3")
 
                         FileIO.FileSystem.CopyFile(temploc & FileIO.FileSystem.GetName(hold(1)), hold(1), True)
 
