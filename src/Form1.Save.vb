@@ -124,12 +124,12 @@ Partial Public Class Form1
                     Musicinfo.ID3v23Tag.Frames.ReplaceFrames(m_PictureFrames, FrameTypes.PictureFrame)
                     Dim Writemeta As Integer = 0
 
-                    For meh = 0 To holdmeta.Count - 1
+                    For meta = 0 To holdmeta.Count - 1
                         ' Metadata entries are found by substring match on "MARK|" plus the file
                         ' path. Only the first match is used.
-                        If holdmeta.item(meh).contains("MARK|" & hold(1)) Then
+                        If holdmeta.item(meta).contains("MARK|" & hold(1)) Then
                             wmetadata.Text = "Yes"
-                            Dim metahold() As String = Split(holdmeta(meh), "|")
+                            Dim metahold() As String = Split(holdmeta(meta), "|")
 
                             With Musicinfo.ID3v23Tag
                                 .WriteFlag = True
@@ -167,7 +167,7 @@ Partial Public Class Form1
                             ' Removing the entry keeps the second pass from applying it again.
                             ' Exit For follows right away, so the index shift does not affect this
                             ' loop.
-                            holdmeta.RemoveAt(meh)
+                            holdmeta.RemoveAt(meta)
                             Try
                                 Musicinfo.Write()
                             Catch ex As Exception
@@ -340,27 +340,27 @@ Partial Public Class Form1
         If holdmeta.Count > 0 'trimmed list now process metadata
             ' Only metadata entries with no artwork entry are left here, since matched ones were
             ' removed above.
-            For meh = 0 To holdmeta.Count - 1
+            For meta = 0 To holdmeta.Count - 1
                 resetstats()
 
-                If holdmeta.item(meh).contains("MARK|") Then
+                If holdmeta.item(meta).contains("MARK|") Then
                     If livestatus.Visible = False Then livestatus.Visible = True
                     ' The stop check runs before any work on the entry, so a stopped job touches
                     ' no more files.
                     If killjob = True Then Exit For
                     'Write as normal first, plus other changes
-                    Dim hold() As String = Split(holdmeta(meh), "|")
+                    Dim hold() As String = Split(holdmeta(meta), "|")
                     Dim filecase As String = Mid(hold(1), hold(1).LastIndexOf(".") + 2, 3).ToLower
 
                     Select Case filecase
                         Case "mp3"
                             currentpic.ImageLocation = ""
                             mfilename.Text = hold(1).Substring(hold(1).LastIndexOf("\") + 1, hold(1).Length - hold(1).LastIndexOf("\") - 1)
-                            ' meh is 0-based, so the display count is meh + 1.
+                            ' meta is 0-based, so the display count is meta + 1.
                             If holdmeta.Count - 1 = 0 Then
-                                countdown.Text = meh + 1 & " of 1"
+                                countdown.Text = meta + 1 & " of 1"
                             Else
-                                countdown.Text = meh + 1 & " of " & holdmeta.Count
+                                countdown.Text = meta + 1 & " of " & holdmeta.Count
                             End If
 
 
@@ -368,7 +368,7 @@ Partial Public Class Form1
                             wartwork.Text = "No"
                             Try
 
-                                upnext.Text = holdmeta.Item(meh + 1).Substring(holdmeta.Item(meh + 1).LastIndexOf("\") + 1, holdmeta.Item(meh + 1).Length - holdmeta.Item(meh + 1).LastIndexOf("\") - 1)
+                                upnext.Text = holdmeta.Item(meta + 1).Substring(holdmeta.Item(meta + 1).LastIndexOf("\") + 1, holdmeta.Item(meta + 1).Length - holdmeta.Item(meta + 1).LastIndexOf("\") - 1)
                             Catch
                                 upnext.Text = "Last Item."
                             End Try
@@ -416,7 +416,7 @@ Partial Public Class Form1
                         Case Else
 
 
-                            Dim hold2() As String = Split(holdmeta(meh), "|")
+                            Dim hold2() As String = Split(holdmeta(meta), "|")
                             ' Same argument layout as the artwork pass, but with no artwork
                             ' arguments, so existing pictures are kept.
                             writing = QuoteArg(hold2(1))
@@ -517,7 +517,7 @@ Partial Public Class Form1
                     livestatus.Visible = False
                 End If
 
-            Next meh
+            Next meta
         End If
         ' The background run starts only when the job was not stopped.
         If killjob = False Then
